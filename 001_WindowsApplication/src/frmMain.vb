@@ -424,7 +424,7 @@ Public Class frmMain
                 .StringEditCharacters = "ABCDEFGHIJKLMNOPQRSTUVWXYZ 0123456789"
 
                 cmbLCDWidth.Text = .LCDWidth
-                cmbLCDBarStyle.SelectedItem = .LCDBarStyle
+                cmbLCDBarStyle.SelectedIndex = .LCDBarStyle
                 txtBitOn.Text = .LCDOnText
                 txtBitOff.Text = .LCDOffText
                 txtStringEditCharacters.Text = .StringEditCharacters
@@ -1166,7 +1166,7 @@ Public Class frmMain
                 With DirectCast(MenuTree.Nodes(0), MenuRootNode)
 
                     cmbLCDWidth.Text = .LCDWidth
-                    cmbLCDBarStyle.SelectedItem = .LCDBarStyle
+                    cmbLCDBarStyle.SelectedIndex = .LCDBarStyle
                     txtBitOn.Text = .LCDOnText
                     txtBitOff.Text = .LCDOffText
                     txtStringEditCharacters.Text = .StringEditCharacters

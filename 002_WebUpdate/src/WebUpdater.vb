@@ -427,7 +427,7 @@ Public Class WebUpdater
     ''' <returns>ISite-Informationen, z.B. Designmodus</returns>
     ''' <remarks></remarks>
     <Description("Gets or sets the System.ComponentModel.ISite of the System.ComponentModel.Component.")> _
-    Public Overrides Property Site() As ComponentModel.ISite
+    Public Overrides Property Site() As System.ComponentModel.ISite
         Set(value As System.ComponentModel.ISite)
             MyBase.Site = value
             If value Is Nothing Then
@@ -435,9 +435,9 @@ Public Class WebUpdater
             End If
 
             Try
-                Dim host = CType(value.GetService(GetType(ComponentModel.Design.IDesignerHost)), System.ComponentModel.Design.IDesignerHost)
+                Dim host = CType(value.GetService(GetType(System.ComponentModel.Design.IDesignerHost)), System.ComponentModel.Design.IDesignerHost)
                 If (host IsNot Nothing) Then
-                    Dim baseComponent As ComponentModel.IComponent = host.RootComponent
+                    Dim baseComponent As System.ComponentModel.IComponent = host.RootComponent
                     If TypeOf baseComponent Is ContainerControl Then
                         Me._ParentForm = baseComponent
                     End If
@@ -887,7 +887,7 @@ Public Class WebUpdater
             End If
         ElseIf Me._StorageDirectory = StorageLocation.Temp Then
             ''temporäres Verzeichnis
-            Me._Download.DownloadDirectory = WebUpdate.Download.GetTempPath()
+            Me._Download.DownloadDirectory = GetTempPath()
             Me._Download.Start()
         ElseIf Me._StorageDirectory = StorageLocation.Application Then
             ''Anwendungsverzeichnis
@@ -1137,7 +1137,7 @@ Public Class WebUpdater
         ''' immer
         ''' </summary>
         ''' <remarks></remarks>
-        Always
+        EveryProgramStart
         ''' <summary>
         ''' Täglich auf Updates überprüfen
         ''' </summary>
