@@ -328,6 +328,8 @@ Partial Class frmMain
         '
         'txtValueVariable
         '
+        Me.txtValueVariable.AutoCompleteMode = System.Windows.Forms.AutoCompleteMode.SuggestAppend
+        Me.txtValueVariable.AutoCompleteSource = System.Windows.Forms.AutoCompleteSource.CustomSource
         resources.ApplyResources(Me.txtValueVariable, "txtValueVariable")
         Me.txtValueVariable.Name = "txtValueVariable"
         '

@@ -954,6 +954,13 @@ Public Class frmMain
         End If
     End Sub
 
+    ' update function label
+    Private Sub cmbFunctionLabel_TextChanged(sender As Object, e As EventArgs) Handles cmbFunctionLabel.TextChanged
+        If MenuTree.Nodes.Count > 0 Then
+            DirectCast(MenuTree.SelectedNode, MenuNode).Subroutine = cmbFunctionLabel.Text
+        End If
+    End Sub
+
     ' update child ID for valid command
     Private Sub nmbrFunctionID_ValueChanged(sender As Object, e As EventArgs) Handles nmbrFunctionID.ValueChanged
         Try
@@ -2548,6 +2555,10 @@ Public Class frmMain
             If (ParseSourceFile(OpenFileDialog.FileName, working_ListVariables, working_ListSubroutines)) Then
                 VariableList = working_ListVariables
                 SubroutineList = working_ListSubroutines
+                cmbFunctionLabel.Items.Clear()
+                cmbFunctionLabel.Items.AddRange(SubroutineList.ToArray())
+                txtValueVariable.AutoCompleteCustomSource.Clear()
+                txtValueVariable.AutoCompleteCustomSource.AddRange(VariableList.ToArray())
             End If
         End If
     End Sub
@@ -2583,7 +2594,7 @@ Public Class frmMain
                     comment_active = False
                 End If
 
-                If Not (_currentline.Trim().Substring(0, 1) = "'") And Not (comment_active) Then ' handle uncommented out stuff
+                If Not (_currentline.Trim().StartsWith("'")) And Not (comment_active) Then ' handle uncommented out stuff
 
                     'find include files
                     If ParseIncludes And _currentline.ToLower().Contains("#include") Then
@@ -2591,7 +2602,7 @@ Public Class frmMain
                         ' Includes are resolved relative to the including file and parsed with
                         ' ParseIncludes left True, so nested includes are followed. Their result
                         ' replaces success.
-                        success = ParseSourceFile(Path.Combine(Path.GetDirectoryName(FileName), _currentline.Substring(index, _currentline.IndexOf("""", index + 1) - index)), ParsedVariableList, ParsedSubroutineList)
+                        success = ParseSourceFile(Path.Combine(Path.GetDirectoryName(FileName), _currentline.Substring(index + 1, _currentline.IndexOf("""", index + 1) - index - 1)), ParsedVariableList, ParsedSubroutineList)
                     End If
 
 
@@ -2635,9 +2646,9 @@ Public Class frmMain
                         index = _currentline.ToLower().IndexOf("sub")
                         ' Only "sub Name()" headers with empty parentheses are listed; "declare"
                         ' lines were excluded above.
-                        If (index = 0 Or _currentline.Substring(index - 1, 1).Trim() = "") And _currentline.Substring(index + 3, 1).Trim() = "" Then
+                        If (index = 0 OrElse _currentline.Substring(index - 1, 1).Trim() = "") AndAlso _currentline.Contains("(") AndAlso _currentline.Substring(index + 3, 1).Trim() = "" Then
                             'candidate
-                            If _currentline.Substring(_currentline.IndexOf("("), _currentline.IndexOf(")") - _currentline.IndexOf("(")).Trim() = "" Then
+                            If _currentline.Substring(_currentline.IndexOf("(") + 1, _currentline.IndexOf(")") - _currentline.IndexOf("(") - 1).Trim() = "" Then
                                 ParsedSubroutineList.Add(_currentline.Substring(index + 4, _currentline.IndexOf("(") - index - 4).Trim())
                             End If
 

@@ -30,7 +30,7 @@ Module ModulePlainCompressedStream
 
   Public Sub Encode(Optional ByVal LineWidth As Byte = 80)
    _BufferStream = New System.IO.MemoryStream
-   _GZIPStream = New GZipStream(_BufferStream, System.IO.Compression.CompressionMode.Compress)
+   _GZIPStream = New GZipStream(_BufferStream, System.IO.Compression.CompressionMode.Compress, True)
 
    Dim DBT() As Byte 'DeByteTemp
    Dim DB As Byte = 0 'ByteTemp
@@ -49,7 +49,8 @@ Module ModulePlainCompressedStream
     Me._GZIPStream.WriteByte(DB)
    Next
 
-   Me._GZIPStream.Flush()
+   ' Closing writes the last compressed block; the buffer stays open (leaveOpen) to be read below.
+   Me._GZIPStream.Close()
    DB = 0
    Dim counter As Byte = 0
 
