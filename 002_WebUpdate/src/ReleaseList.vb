@@ -87,9 +87,6 @@ Public Class ReleaseList
         'Release Fields instance
         Dim filedata As ReleaseList
 
-        'Set the serializer for the class
-        Dim wxml As New Xml.Serialization.XmlSerializer(GetType(ReleaseList))
-
         'Call the WebService Method ReleaseList over HTTP
         Dim req As WebRequest = WebRequest.Create(url)
         'Configure for XML request
