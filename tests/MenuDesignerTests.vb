@@ -12,6 +12,8 @@ Public Class MenuDesignerTests
     Private Shared Function MainForm() As frmMain
         Dim f As frmMain = Global.WindowsApplication.My.MyProject.Forms.frmMain
         If Not f.Visible Then
+            ' The search at start has tests of its own.
+            f.WebUpdater.Interval = WebUpdate.WebUpdater.UpdateInterval.Never
             f.Show()
         End If
         Return f

@@ -64,7 +64,7 @@ Public Module Ui
     ''' Calls answer with the next open window whose type is named typeName, from a timer that also
     ''' runs inside modal loops. Call it on the UI thread before the step that opens the window.
     ''' </summary>
-    Public Sub WhenOpens(ByVal typeName As String, ByVal answer As Action(Of Form))
+    Public Function WhenOpens(ByVal typeName As String, ByVal answer As Action(Of Form)) As System.Windows.Forms.Timer
         Dim timer As New System.Windows.Forms.Timer With {.Interval = 50}
         AddHandler timer.Tick, Sub()
                                    For Each f As Form In Application.OpenForms
@@ -76,7 +76,8 @@ Public Module Ui
                                    Next
                                End Sub
         timer.Start()
-    End Sub
+        Return timer
+    End Function
 
     ''' <summary>
     ''' Answers the next message box with result and returns a function that gives its text.

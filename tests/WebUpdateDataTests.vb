@@ -3,6 +3,10 @@ Imports System.IO
 Imports System.Xml
 Imports WebUpdate
 
+''' <summary>
+''' Controls are made on the UI thread only: the first thread that makes one receives the posts of
+''' the download's events under Mono.
+''' </summary>
 Public Class WebUpdateDataTests
 
     Private Shared Function SampleList() As ReleaseList
@@ -63,15 +67,17 @@ Public Class WebUpdateDataTests
 
     <Fact>
     Public Sub ListsFillAListView()
-        Dim list As ReleaseList = SampleList()
-        Dim lv As New ListView()
-        list.List(lv)
-        Assert.Equal({"Old", "Menu 2"}, lv.Items.Cast(Of ListViewItem).Select(Function(i) i.Text))
-        Assert.Equal("Released", lv.Items(1).SubItems(2).Text)
-        list.Release.ListFiles(lv)
-        Assert.Equal("EXE", lv.Items(0).Tag)
-        Assert.Equal(" ", lv.Items(0).SubItems(1).Text)
-        Assert.Equal("", lv.Items(1).Tag)
+        Ui.Run(Sub()
+                   Dim list As ReleaseList = SampleList()
+                   Dim lv As New ListView()
+                   list.List(lv)
+                   Assert.Equal({"Old", "Menu 2"}, lv.Items.Cast(Of ListViewItem).Select(Function(i) i.Text))
+                   Assert.Equal("Released", lv.Items(1).SubItems(2).Text)
+                   list.Release.ListFiles(lv)
+                   Assert.Equal("EXE", lv.Items(0).Tag)
+                   Assert.Equal(" ", lv.Items(0).SubItems(1).Text)
+                   Assert.Equal("", lv.Items(1).Tag)
+               End Sub)
     End Sub
 
     <Fact>
@@ -132,16 +138,18 @@ Public Class WebUpdateDataTests
 
     <Fact>
     Public Sub ProgressBarText()
-        Dim bar As New XProgressBar With {.Minimum = 10, .Maximum = 30, .Value = 15, .Prefix = "a - ", .Suffix = "!"}
-        Assert.Equal(25.0F, bar.GetPercentage())
-        Assert.Equal("a - 25%!", bar.GetText())
-        bar.ShowValue = True
-        Assert.Equal("a - 15!", bar.GetText())
-        bar.ShowValue = False
-        bar.Caption = "Loading"
-        Assert.Equal("Loading", bar.GetText())
-        bar.Value = 99
-        Assert.Equal(30, bar.Value)
+        Ui.Run(Sub()
+                   Dim bar As New XProgressBar With {.Minimum = 10, .Maximum = 30, .Value = 15, .Prefix = "a - ", .Suffix = "!"}
+                   Assert.Equal(25.0F, bar.GetPercentage())
+                   Assert.Equal("a - 25%!", bar.GetText())
+                   bar.ShowValue = True
+                   Assert.Equal("a - 15!", bar.GetText())
+                   bar.ShowValue = False
+                   bar.Caption = "Loading"
+                   Assert.Equal("Loading", bar.GetText())
+                   bar.Value = 99
+                   Assert.Equal(30, bar.Value)
+               End Sub)
     End Sub
 
 End Class
