@@ -1,3 +1,4 @@
+Imports System.IO
 Imports WindowsApplication
 
 ''' <summary>
@@ -19,17 +20,195 @@ Public Class MenuDesignerTests
         Return f
     End Function
 
+    ''' <summary>
+    ''' A new menu on the shown main window.
+    ''' </summary>
+    Private Shared Function NewMenu() As frmMain
+        Dim f As frmMain = MainForm()
+        f.btnNew.PerformClick()
+        Return f
+    End Function
+
+    ''' <summary>
+    ''' Adds an entry with caption below the selected one, as the toolbar does, and selects it.
+    ''' </summary>
+    Private Shared Function AddEntry(ByVal f As frmMain, ByVal caption As String) As TreeNode
+        f.txtNodeCaption.Text = caption
+        f.btnAddEntry.PerformClick()
+        Dim added As TreeNode = f.MenuTree.SelectedNode.Nodes(f.MenuTree.SelectedNode.Nodes.Count - 1)
+        f.MenuTree.SelectedNode = added
+        Return added
+    End Function
+
+    ''' <summary>
+    ''' Makes the selected entry a value of type valueType with start, min, max and step.
+    ''' </summary>
+    Private Shared Sub SetValue(ByVal f As frmMain, ByVal valueType As String, ByVal start As String, Optional ByVal min As String = "", Optional ByVal max As String = "", Optional ByVal stepText As String = "")
+        f.SelectEntryType.SelectedItem = "Value"
+        f.SelectValueType.SelectedItem = valueType
+        f.txtValueStart.Text = start
+        f.txtValueMin.Text = min
+        f.txtValueMax.Text = max
+        f.txtValueStep.Text = stepText
+    End Sub
+
+    Private Shared Function TempFolder() As String
+        Dim folder As String = Path.Combine(Path.GetTempPath(), "menu-test-" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(folder)
+        Return folder
+    End Function
+
+    ''' <summary>
+    ''' Saves through Save, declines the offer to copy the source files; the file's lines.
+    ''' </summary>
+    Private Shared Function SaveLines(ByVal f As frmMain, Optional ByVal fileName As String = Nothing) As String()
+        If fileName Is Nothing Then
+            fileName = Path.Combine(TempFolder(), "menu.bas")
+        End If
+        Dim offer As Func(Of String) = Ui.AnswerMessageBox(DialogResult.No)
+        f.Save(fileName)
+        Assert.True(Ui.WaitFor(Function() offer() IsNot Nothing))
+        Return File.ReadAllLines(fileName)
+    End Function
+
     <Fact>
     Public Sub StartShowsMenuSettingsWithWidth16()
         Ui.Run(Sub()
-                   Dim f As frmMain = MainForm()
-                   f.btnNew.PerformClick()
+                   Dim f As frmMain = NewMenu()
                    Assert.Equal("Menu Settings", f.MenuTree.Nodes(0).Text)
                    Assert.Same(f.MenuTree.Nodes(0), f.MenuTree.SelectedNode)
                    Assert.True(f.pnlSetup.Visible)
                    Assert.Equal("16", f.cmbLCDWidth.Text)
                    Assert.Equal(1, f.cmbLCDBarStyle.SelectedIndex)
                    Assert.Equal("LCD Menu Designer 1.0.0.0 - New Menu", f.Text)
+               End Sub)
+    End Sub
+
+    ''' <summary>
+    ''' A menu with a byte value, a string value, a function and a sub menu with a back entry.
+    ''' </summary>
+    Private Shared Function SampleMenu() As frmMain
+        Dim f As frmMain = NewMenu()
+        AddEntry(f, "Settings")
+        AddEntry(f, "Back")
+        f.SelectEntryType.SelectedItem = "Back"
+        f.MenuTree.SelectedNode = f.MenuTree.Nodes(0)
+        AddEntry(f, "Brightness")
+        SetValue(f, "Byte", "300", "-5", "12.6", "abc")
+        f.CheckBoxEEPROMPreserve.Checked = True
+        f.txtValueVariable.Text = "Light"
+        f.MenuTree.SelectedNode = f.MenuTree.Nodes(0)
+        AddEntry(f, "Name")
+        SetValue(f, "String", "Box")
+        f.MenuTree.SelectedNode = f.MenuTree.Nodes(0)
+        AddEntry(f, "Run")
+        f.SelectEntryType.SelectedItem = "Function"
+        f.nmbrFunctionID.Value = 7
+        f.cmbFunctionLabel.Text = "Do_it"
+        Return f
+    End Function
+
+    <Fact>
+    Public Sub SettingsReachTheSavedFile()
+        Ui.Run(Sub()
+                   Dim f As frmMain = SampleMenu()
+                   f.MenuTree.SelectedNode = f.MenuTree.Nodes(0)
+                   f.cmbLCDWidth.SelectedItem = "20"
+                   f.cmbLCDBarStyle.SelectedIndex = 3
+                   f.txtBitOn.Text = "Yes"
+                   f.txtBitOff.Text = "No"
+                   f.txtStringEditCharacters.Text = "AB12"
+                   Dim lines As String() = SaveLines(f)
+                   Assert.Equal({"Const Lcd_width = 20", "Const Lcd_bar_style = 3", "Const Lcd_bit_display_off = ""No""", "Const Lcd_bit_display_on = ""Yes"""}, lines.Skip(2).Take(4))
+                   Assert.Contains("   Data ""AB12""", lines)
+                   ' The root panel shows the stored settings again.
+                   f.MenuTree.SelectedNode = f.MenuTree.Nodes(0).Nodes(0)
+                   f.MenuTree.SelectedNode = f.MenuTree.Nodes(0)
+                   Assert.Equal(3, f.cmbLCDBarStyle.SelectedIndex)
+                   Assert.Equal("20", f.cmbLCDWidth.Text)
+               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub EntriesAreAddedDeletedMovedDraggedAndRenamed()
+        Ui.Run(Sub()
+                   Dim f As frmMain = NewMenu()
+                   Dim first As TreeNode = AddEntry(f, "A")
+                   Assert.Equal("Entry 2", f.txtNodeCaption.Text)
+                   For Each caption As String In {"B", "C"}
+                       f.MenuTree.SelectedNode = f.MenuTree.Nodes(0)
+                       AddEntry(f, caption)
+                   Next
+                   Dim entries As TreeNodeCollection = f.MenuTree.Nodes(0).Nodes
+                   Assert.True(CObj(first).IsDefault)
+                   Assert.False(CObj(entries(1)).IsDefault)
+                   f.ToolStripButtonMoveUp.PerformClick()
+                   Assert.Equal({"A", "C", "B"}, entries.Cast(Of TreeNode).Select(Function(n) n.Text))
+                   f.ToolStripButtonMoveDown.PerformClick()
+                   f.ToolStripButtonMoveDown.PerformClick()
+                   Assert.Equal({"A", "B", "C"}, entries.Cast(Of TreeNode).Select(Function(n) n.Text))
+                   f.MenuTree.SelectedNode = entries(1)
+                   f.btnDeleteEntry.PerformClick()
+                   Assert.Equal({"A", "C"}, entries.Cast(Of TreeNode).Select(Function(n) n.Text))
+                   Assert.Equal("Entry 2", f.txtNodeCaption.Text)
+                   ' Drag C onto A: A takes it as a child and becomes a link to it.
+                   Dim dragged As TreeNode = entries(1)
+                   Dim data As New DataObject(dragged)
+                   Dim over As Point = f.MenuTree.PointToScreen(New Point(first.Bounds.X + 2, first.Bounds.Y + 2))
+                   Dim overArgs As New DragEventArgs(data, 0, over.X, over.Y, DragDropEffects.Move, DragDropEffects.None)
+                   Ui.Invoke(f, "TreeView_DragOver", f.MenuTree, overArgs)
+                   Assert.Equal(DragDropEffects.Move, overArgs.Effect)
+                   Ui.Invoke(f, "TreeView_DragDrop", f.MenuTree, New DragEventArgs(data, 0, over.X, over.Y, DragDropEffects.Move, DragDropEffects.Move))
+                   Assert.Same(first, dragged.Parent)
+                   Assert.Equal("MenuLink", CObj(first).EntryType.ToString())
+                   ' Dropping A into its own child is refused.
+                   Dim inside As Point = f.MenuTree.PointToScreen(New Point(dragged.Bounds.X + 2, dragged.Bounds.Y + 2))
+                   Dim refused As New DragEventArgs(New DataObject(first), 0, inside.X, inside.Y, DragDropEffects.Move, DragDropEffects.None)
+                   Ui.Invoke(f, "TreeView_DragOver", f.MenuTree, refused)
+                   Assert.Equal(DragDropEffects.None, refused.Effect)
+                   ' Rename through the caption box.
+                   f.MenuTree.SelectedNode = dragged
+                   f.txtEntryCaption.Text = "Contrast"
+                   Ui.Invoke(f, "txtEntryCaption_Leave", f.txtEntryCaption, EventArgs.Empty)
+                   Assert.Equal("Contrast", dragged.Text)
+               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub EntryTypesReachTheSavedFile()
+        Ui.Run(Sub()
+                   Dim f As frmMain = SampleMenu()
+                   ' Back is refused at the top level; Exit and a read-only integer go below Settings.
+                   f.SelectEntryType.SelectedItem = "Back"
+                   Assert.Equal("Link", f.SelectEntryType.SelectedItem)
+                   f.SelectEntryType.SelectedItem = "Function"
+                   f.nmbrFunctionID.Value = 7
+                   f.MenuTree.SelectedNode = f.MenuTree.Nodes(0).Nodes(0)
+                   AddEntry(f, "Leave")
+                   f.SelectEntryType.SelectedItem = "Exit"
+                   f.MenuTree.SelectedNode = f.MenuTree.Nodes(0).Nodes(0)
+                   AddEntry(f, "Speed")
+                   SetValue(f, "Integer", "-40000", "-40000", "10", "1")
+                   f.chkReadOnlyValue.Checked = True
+                   Assert.False(f.txtValueStart.Enabled)
+                   f.btnSetAsDefault.PerformClick()
+                   ' A leaf link whose destination is picked in the link tree: Back then links to Run.
+                   f.MenuTree.SelectedNode = f.MenuTree.Nodes(0)
+                   AddEntry(f, "Jump")
+                   f.LinkToTree.SelectedNode = f.LinkToTree.Nodes(f.LinkToTree.Nodes.Count - 2)
+                   Dim lines As String() = SaveLines(f)
+                   Dim Row = Function(kind As String, text As String) lines.Single(Function(l) l.StartsWith("   Data " & kind) AndAlso l.EndsWith(", " & text)).Split("'"c)(0).TrimEnd()
+                   Assert.Equal("   Data Menu_link, 0, 8, 5, 2", Row("Menu_link", "Settings"))
+                   Assert.Equal("   Data Menu_link, 5, 4, 3, 1", Row("Menu_link", "{127} Back"))
+                   Assert.Equal("   Data Menu_exit, 6, 2, 4, 0", Row("Menu_exit", "{127} Exit"))
+                   Assert.Equal("   Data Menu_function, 3, 6, 8, 7", Row("Menu_function", "Run"))
+                   Assert.Equal("   Data Menu_link, 4, 7, 1, 7", Row("Menu_link", "Jump"))
+                   Assert.Contains("Const Menu_default_entry = 4", lines)
+                   Assert.Contains("Const Menu_eeprom_size = 2", lines)
+                   Assert.Equal("   Data Menu_value_byte + Menu_value_flag_eeprom_preserve, 1, 1, 5, 13, 255", Row("Menu_value_", "Brightness"))
+                   Assert.Equal("   Data Menu_value_integer, 1, 0%, -32768%, 10%", Row("Menu_value_", "Speed, read only"))
+                   Assert.Equal("   Data Menu_value_string, 1, 1, ""Box""", Row("Menu_value_", "Name"))
+                   Assert.Contains("   Menu_value_varpointer(1) = Varptr(Light)                 ' Brightness, entry: 5, value: 1", lines)
                End Sub)
     End Sub
 

@@ -639,7 +639,9 @@ Public Class frmMain
                 Case "Back"
                     ' Index 0 re-selects Link, which raises this handler again with the link case.
                     If MenuTree.SelectedNode.Parent Is MenuTree.Nodes(0) Then
-                        ' back entry cannot be added to the root
+                        ' back entry cannot be added to the root; a function's ID went back to the
+                        ' pool above, so the link case must not return it a second time.
+                        _SelectedNode.SetType(EntryTypeEnum.MenuLink)
                         SelectEntryType.SelectedIndex = 0
                     Else
                         pnlLink.Visible = False
@@ -718,7 +720,7 @@ Public Class frmMain
             Else
                 ' delete selected node, if it is not the default one
                 If Not DirectCast(MenuTree.SelectedNode, MenuNode).EntryType = EntryTypeEnum.MenuCommon Then
-                    MenuTree.Nodes.Remove(MenuTree.SelectedNode)
+                    MenuTree.SelectedNode.Remove()
                 End If
             End If
 
