@@ -212,4 +212,164 @@ Public Class MenuDesignerTests
                End Sub)
     End Sub
 
+    <Fact>
+    Public Sub SaveAsOffersTheSourceFilesOnce()
+        Ui.Run(Sub()
+                   Dim f As frmMain = SampleMenu()
+                   Dim folder As String = TempFolder()
+                   Ui.AnswerFileDialog(f.SaveFileDialog, Path.Combine(folder, "house.bas"))
+                   Dim offer As Func(Of String) = Ui.AnswerMessageBox(DialogResult.Yes)
+                   f.btnSaveAs.PerformClick()
+                   Assert.StartsWith("The menu source files (menu.inc, lcd_bar.inc, tickers.inc) could not be found", offer())
+                   Assert.EndsWith(" - house.bas", f.Text)
+                   Assert.Contains("###DESIGNER###", File.ReadAllLines(Path.Combine(folder, "house.bas")))
+                   For Each source As String In {"menu.inc", "tickers.inc", "lcd_bar.inc"}
+                       Assert.Equal(File.ReadAllBytes(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "menu_src", source)), File.ReadAllBytes(Path.Combine(folder, source)))
+                   Next
+                   ' The copies are the same version now, so Save asks no more.
+                   Dim asked As Boolean = False
+                   Dim watch As System.Windows.Forms.Timer = Ui.WhenOpens("MessageBoxForm", Sub(m)
+                                                                                              asked = True
+                                                                                              m.DialogResult = DialogResult.No
+                                                                                          End Sub)
+                   f.btnSave.PerformClick()
+                   watch.Stop()
+                   Assert.False(asked)
+               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub OpenBringsTheMenuBackAndRefusesOtherFiles()
+        Ui.Run(Sub()
+                   Dim f As frmMain = SampleMenu()
+                   f.MenuTree.SelectedNode = f.MenuTree.Nodes(0).Nodes(2)
+                   f.btnSetAsDefault.PerformClick()
+                   Dim fileName As String = Path.Combine(TempFolder(), "menu.bas")
+                   SaveLines(f, fileName)
+                   f.btnNew.PerformClick()
+                   Ui.AnswerFileDialog(f.OpenFileDialog, fileName)
+                   f.btnOpen.PerformClick()
+                   Dim entries As TreeNodeCollection = f.MenuTree.Nodes(0).Nodes
+                   Assert.Equal({"Settings", "Brightness", "Name", "Run"}, entries.Cast(Of TreeNode).Select(Function(n) n.Text))
+                   Assert.Equal("{127} Back", entries(0).Nodes(0).Text)
+                   Assert.Equal("MenuBack", CObj(entries(0).Nodes(0)).EntryType.ToString())
+                   Assert.True(CObj(entries(2)).IsDefault)
+                   Assert.Equal(" - menu.bas", f.Text.Substring(f.Text.Length - 11))
+                   f.MenuTree.SelectedNode = entries(1)
+                   Assert.Equal({"Value", "Byte", "255", "5", "13", "Light"}, {f.SelectEntryType.Text, f.SelectValueType.Text, f.txtValueStart.Text, f.txtValueMin.Text, f.txtValueMax.Text, f.txtValueVariable.Text})
+                   Assert.True(f.CheckBoxEEPROMPreserve.Checked)
+                   f.MenuTree.SelectedNode = entries(3)
+                   Assert.Equal(7D, f.nmbrFunctionID.Value)
+                   ' A file without designer data is refused.
+                   Dim plain As String = Path.Combine(TempFolder(), "plain.bas")
+                   File.WriteAllLines(plain, {"$nocompile", "Const Lcd_width = 16", "' no designer data"})
+                   Dim refusal As Func(Of String) = Ui.AnswerMessageBox(DialogResult.OK)
+                   f.Open(plain)
+                   Assert.Equal("File does not contain valid LCD Menu Designer data!", refusal())
+               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub FontTableGivesTheCharacterCode()
+        Ui.Run(Sub()
+                   Dim f As frmMain = MainForm()
+                   f.btnShowFontTable.PerformClick()
+                   Dim table As dlgFontTable = Global.WindowsApplication.My.MyProject.Forms.dlgFontTable
+                   Assert.True(Ui.WaitFor(Function() CInt(Ui.Field(table, "XCellSize")) > 0))
+                   Dim x As Integer = CInt(Ui.Field(table, "XOffsetChars")) + CInt(Ui.Field(table, "XCellSize")) * 5 \ 2
+                   Dim y As Integer = CInt(Ui.Field(table, "YOffset")) + CInt(Ui.Field(table, "YCellSize")) * 3 \ 2
+                   Cursor.Position = table.imgFontTable.PointToScreen(New Point(x, y))
+                   Ui.Invoke(table, "imgFontTable_MouseMove", table.imgFontTable, Nothing)
+                   Ui.Invoke(table, "PictureBox1_Click", table.imgFontTable, EventArgs.Empty)
+                   Assert.Equal(New Point(x, y), table.imgFontTable.PointToClient(Cursor.Position))
+                   Assert.Equal("b7-b4: 0100", table.lblSelectedX.Text)
+                   Assert.Equal("b3-b0: 0001", table.lblSelectedY.Text)
+                   Assert.Equal("{065}", table.txtCharacters.Text)
+                   table.OK_Button.PerformClick()
+                   Assert.False(table.Visible)
+                   Assert.Equal("{065}", Clipboard.GetText())
+               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub AboutShowsTitleAndVersion()
+        Ui.Run(Sub()
+                   Dim f As frmMain = MainForm()
+                   Dim shown As String = Nothing
+                   Ui.WhenOpens("frmAbout", Sub(a)
+                                                Dim about As frmAbout = DirectCast(a, frmAbout)
+                                                shown = about.Text & "|" & about.lblVersion.Text
+                                                about.OK_Button.PerformClick()
+                                            End Sub)
+                   f.btnAbout.PerformClick()
+                   Assert.Equal("About LCD Menu Designer|Version 1.0.0.0", shown)
+               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub ShowSourceFilesStartsExplorerOnMenuSrc()
+        ' A stand-in explorer.exe that notes the folder it is asked to show.
+        Dim folder As String = TempFolder()
+        Dim explorer As String = Path.Combine(folder, "explorer.exe")
+        File.WriteAllText(explorer, "#!/bin/sh" & vbLf & "echo ""$1"" > """ & folder & "/shown.txt""" & vbLf)
+        Process.Start("chmod", "+x """ & explorer & """").WaitForExit()
+        Dim searchPath As String = Environment.GetEnvironmentVariable("PATH")
+        Environment.SetEnvironmentVariable("PATH", folder & ":" & searchPath)
+        Try
+            Ui.Run(Sub() MainForm().ToolStripButtonShowSourceFiles.PerformClick())
+            Assert.True(Ui.WaitFor(Function() File.Exists(Path.Combine(folder, "shown.txt"))))
+        Finally
+            Environment.SetEnvironmentVariable("PATH", searchPath)
+        End Try
+        Dim shown As String = File.ReadAllText(Path.Combine(folder, "shown.txt")).Trim()
+        Assert.Equal("menu_src", Path.GetFileName(shown))
+        Assert.True(File.Exists(Path.Combine(shown, "menu.inc")))
+    End Sub
+
+    <Fact>
+    Public Sub LoadLabelsFillsFunctionLabelsAndVariables()
+        Dim folder As String = TempFolder()
+        File.WriteAllLines(Path.Combine(folder, "main.bas"), {"' demo program", "$regfile = ""m8def.dat""", "Dim Counter As Byte , Speed As Word", "Declare Sub Beep_once()", "",
+                                                              "#include ""extra.bas""", "", "Main_loop:", "   Gosub Do_it", "Goto Main_loop", "",
+                                                              "Sub Beep_once()", "End Sub", "Do_it:   ' one step", "Return", "'(", "Hidden:", "')"})
+        File.WriteAllLines(Path.Combine(folder, "extra.bas"), {"Dim Level As Integer", "Sub Refresh_display()", "End Sub"})
+        Ui.Run(Sub()
+                   Dim f As frmMain = NewMenu()
+                   AddEntry(f, "Run")
+                   f.SelectEntryType.SelectedItem = "Function"
+                   Ui.AnswerFileDialog(f.OpenFileDialog, Path.Combine(folder, "main.bas"))
+                   f.btnLoadLabelsFromFile.PerformClick()
+                   Assert.Equal({"Beep_once", "Do_it", "Main_loop", "Refresh_display"}, f.cmbFunctionLabel.Items.Cast(Of String))
+                   Assert.Equal({"Counter", "Speed", "Level"}, f.txtValueVariable.AutoCompleteCustomSource.Cast(Of String))
+                   f.cmbFunctionLabel.SelectedItem = "Do_it"
+                   f.MenuTree.SelectedNode = f.MenuTree.Nodes(0)
+                   f.MenuTree.SelectedNode = f.MenuTree.Nodes(0).Nodes(0)
+                   Assert.Equal("Do_it", f.cmbFunctionLabel.Text)
+                   ' A missing include fails the parse.
+                   File.Delete(Path.Combine(folder, "extra.bas"))
+                   Assert.False(f.ParseSourceFile(Path.Combine(folder, "main.bas"), New List(Of String), New List(Of String)))
+               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub WriteVersionWritesVersionInfoAndEnds()
+        Dim exe As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "..", "001_WindowsApplication", "src", "bin", "Debug", "WindowsApplication.exe"))
+        Dim info As String = Path.GetFullPath(Path.Combine(Path.GetDirectoryName(exe), "..", "..", "..", "scripts", "VersionInfo.iss"))
+        File.Delete(info)
+        Dim program As Process = Process.Start(New ProcessStartInfo("mono", """" & exe & """ /writeversion") With {.UseShellExecute = False})
+        Assert.True(program.WaitForExit(60000))
+        Assert.Equal(0, program.ExitCode)
+        Assert.Equal({"#define MAJOR 1", "#define MINOR 0", "#define RELEASE 0", "#define BUILD 0"}, File.ReadAllLines(info))
+    End Sub
+
+    <Fact>
+    Public Sub ExitClosesTheMainWindow()
+        Ui.Run(Sub()
+                   Dim f As frmMain = MainForm()
+                   f.btnExit.PerformClick()
+                   Assert.True(Ui.WaitFor(Function() f.IsDisposed))
+                   Assert.NotSame(f, MainForm())
+               End Sub)
+    End Sub
+
 End Class

@@ -92,6 +92,16 @@ Public Module Ui
     End Function
 
     ''' <summary>
+    ''' Answers the next open or save dialog of dialog with fileName, typed into its file name box.
+    ''' </summary>
+    Public Sub AnswerFileDialog(ByVal dialog As FileDialog, ByVal fileName As String)
+        WhenOpens("DialogForm", Sub(f)
+                                    DirectCast(Field(dialog, "fileNameComboBox"), ComboBox).Text = fileName
+                                    DirectCast(Field(dialog, "openSaveButton"), Button).PerformClick()
+                                End Sub)
+    End Sub
+
+    ''' <summary>
     ''' Reads a private field, e.g. a form's control or a designer field.
     ''' </summary>
     Public Function Field(ByVal target As Object, ByVal name As String) As Object

@@ -619,7 +619,10 @@ Public Class frmMain
                     pnlValue.Visible = True
                     pnlFunction.Visible = False
 
+                    Dim _NewValue As Boolean = Not _SelectedNode.EntryType = EntryTypeEnum.MenuValue
                     DirectCast(MenuTree.SelectedNode, MenuBaseNode).SetType(EntryTypeEnum.MenuValue)
+                    ' An entry that becomes a value shows its own settings, not the last value's.
+                    If _NewValue Then MenuTree_AfterSelect(MenuTree, Nothing)
                 Case "Function"
                     pnlLink.Visible = False
                     pnlValue.Visible = False
@@ -632,6 +635,7 @@ Public Class frmMain
                         ' 3.
                         MenuNode._FunctionIDPool += 1
                         nmbrFunctionID.Value = _SelectedNode.ChildID
+                        cmbFunctionLabel.Text = _SelectedNode.Subroutine
                     End If
 
                     _SelectedNode.SetType(EntryTypeEnum.MenuFunction)
