@@ -242,30 +242,47 @@ Public Class MenuDesignerTests
     Public Sub OpenBringsTheMenuBackAndRefusesOtherFiles()
         Ui.Run(Sub()
                    Dim f As frmMain = SampleMenu()
-                   f.MenuTree.SelectedNode = f.MenuTree.Nodes(0).Nodes(2)
+                   ' An entry added under the first one after the others: the first save renumbers them.
+                   f.MenuTree.SelectedNode = f.MenuTree.Nodes(0).Nodes(0)
+                   AddEntry(f, "Up")
+                   f.SelectEntryType.SelectedItem = "Back"
+                   f.MenuTree.SelectedNode = f.MenuTree.Nodes(0).Nodes(3)
                    f.btnSetAsDefault.PerformClick()
+                   f.MenuTree.SelectedNode = f.MenuTree.Nodes(0)
+                   f.cmbLCDWidth.SelectedItem = "20"
+                   f.cmbLCDBarStyle.SelectedIndex = 3
+                   f.txtBitOn.Text = "Ein"
+                   f.txtBitOff.Text = "Aus"
                    Dim fileName As String = Path.Combine(TempFolder(), "menu.bas")
                    SaveLines(f, fileName)
                    f.btnNew.PerformClick()
                    Ui.AnswerFileDialog(f.OpenFileDialog, fileName)
                    f.btnOpen.PerformClick()
+                   ' The root panel shows the file's settings at once.
+                   Assert.Same(f.MenuTree.Nodes(0), f.MenuTree.SelectedNode)
+                   Assert.Equal({"20", "3", "Ein", "Aus"}, {f.cmbLCDWidth.Text, CStr(f.cmbLCDBarStyle.SelectedIndex), f.txtBitOn.Text, f.txtBitOff.Text})
                    Dim entries As TreeNodeCollection = f.MenuTree.Nodes(0).Nodes
                    Assert.Equal({"Settings", "Brightness", "Name", "Run"}, entries.Cast(Of TreeNode).Select(Function(n) n.Text))
                    Assert.Equal("{127} Back", entries(0).Nodes(0).Text)
                    Assert.Equal("MenuBack", CObj(entries(0).Nodes(0)).EntryType.ToString())
-                   Assert.True(CObj(entries(2)).IsDefault)
+                   Assert.True(CObj(entries(3)).IsDefault)
                    Assert.Equal(" - menu.bas", f.Text.Substring(f.Text.Length - 11))
                    f.MenuTree.SelectedNode = entries(1)
                    Assert.Equal({"Value", "Byte", "255", "5", "13", "Light"}, {f.SelectEntryType.Text, f.SelectValueType.Text, f.txtValueStart.Text, f.txtValueMin.Text, f.txtValueMax.Text, f.txtValueVariable.Text})
                    Assert.True(f.CheckBoxEEPROMPreserve.Checked)
                    f.MenuTree.SelectedNode = entries(3)
                    Assert.Equal(7D, f.nmbrFunctionID.Value)
-                   ' A file without designer data is refused.
+                   ' A file without designer data is refused, and left free for the next Save.
                    Dim plain As String = Path.Combine(TempFolder(), "plain.bas")
                    File.WriteAllLines(plain, {"$nocompile", "Const Lcd_width = 16", "' no designer data"})
+                   Ui.AnswerFileDialog(f.OpenFileDialog, plain)
                    Dim refusal As Func(Of String) = Ui.AnswerMessageBox(DialogResult.OK)
-                   f.Open(plain)
+                   f.btnOpen.PerformClick()
                    Assert.Equal("File does not contain valid LCD Menu Designer data!", refusal())
+                   Dim offer As Func(Of String) = Ui.AnswerMessageBox(DialogResult.No)
+                   f.btnSave.PerformClick()
+                   Assert.True(Ui.WaitFor(Function() offer() IsNot Nothing))
+                   Assert.Contains("###DESIGNER###", File.ReadAllLines(plain))
                End Sub)
     End Sub
 
@@ -331,7 +348,7 @@ Public Class MenuDesignerTests
         Dim folder As String = TempFolder()
         File.WriteAllLines(Path.Combine(folder, "main.bas"), {"' demo program", "$regfile = ""m8def.dat""", "Dim Counter As Byte , Speed As Word", "Declare Sub Beep_once()", "",
                                                               "#include ""extra.bas""", "", "Main_loop:", "   Gosub Do_it", "Goto Main_loop", "",
-                                                              "Sub Beep_once()", "End Sub", "Do_it:   ' one step", "Return", "'(", "Hidden:", "')"})
+                                                              "Sub Beep_once()", "End Sub", "Do_it:   ' one step", "Gosub Lcd_dim", "Return", "'(", "Hidden:", "')"})
         File.WriteAllLines(Path.Combine(folder, "extra.bas"), {"Dim Level As Integer", "Sub Refresh_display()", "End Sub"})
         Ui.Run(Sub()
                    Dim f As frmMain = NewMenu()

@@ -1469,6 +1469,7 @@ Public Class frmMain
             line = RemoveWhitespace(_Reader.ReadLine)
             If _Reader.EndOfStream Then
                 MessageBox.Show("File does not contain valid LCD Menu Designer data!", "File open error")
+                _ReadStream.Close()
                 Exit Sub
             End If
         End While
@@ -1527,6 +1528,11 @@ Public Class frmMain
             ' SaveNodesFileFormat_1_0.
             MenuNode.EEPROMSize = 1
 
+            ' --- generate entry/value IDs ---
+
+            ' update entry IDs for all nodes
+            UpdateNodeIndexes(1, Nothing)
+
             ' save menu settings in new format
             With DirectCast(MenuTree.Nodes(0), MenuRootNode)
                 _Writer.WriteLine(.LCDWidth)
@@ -1539,11 +1545,6 @@ Public Class frmMain
                 _Writer.WriteLine(DirectCast(.Nodes(0), MenuNode).GetDefault().EntryID)
             End With
 
-
-            ' --- generate entry/value IDs ---
-
-            ' update entry IDs for all nodes
-            UpdateNodeIndexes(1, Nothing)
 
             ' go through tree recursively
             SaveNodesFileFormat_1_0(_Writer, MenuTree.Nodes(0).Nodes, _StringIndex, _StringCount)
@@ -2241,6 +2242,8 @@ Public Class frmMain
         DirectCast(MenuTree.Nodes(0).Nodes(0), MenuNode).GetNodeByIndex(_default).IsDefault = True
 
         MenuTree.Nodes(0).ExpandAll()
+        ' NewMenu left the root selected; show its loaded settings in the root panel.
+        MenuTree_AfterSelect(MenuTree, New TreeViewEventArgs(MenuTree.Nodes(0)))
     End Sub
 #End Region
 #Region "FileFormat_1_1"
@@ -2624,7 +2627,7 @@ Public Class frmMain
                         ElseIf _currentline.Substring(index - 1, 1) = " " Then
                             space_count = space_count + 1
                         End If
-                        If _currentline.Substring(index + 3, 1) = " " Then
+                        If _currentline.Length > index + 3 AndAlso _currentline.Substring(index + 3, 1) = " " Then
                             space_count = space_count + 1
                         End If
                         If _currentline.ToLower().Contains(" as ") Then

@@ -300,7 +300,7 @@ Public Class Serializer
 
                 Dim attsize As XmlAttribute = CType(ToAttribute(CDbl(p.Size), "Size", doc), XmlAttribute)
 
-                Dim attstyle As XmlAttribute = CType(ToAttribute(System.Enum.GetName(GetType(FontStyle), p.Style), "Style", doc), XmlAttribute)
+                Dim attstyle As XmlAttribute = CType(ToAttribute(p.Style.ToString(), "Style", doc), XmlAttribute)
 
                 ToNode.Attributes.Append(att)
                 ToNode.Attributes.Append(attsize)
