@@ -2243,7 +2243,7 @@ Public Class frmMain
 
         MenuTree.Nodes(0).ExpandAll()
         ' NewMenu left the root selected; show its loaded settings in the root panel.
-        MenuTree_AfterSelect(MenuTree, New TreeViewEventArgs(MenuTree.Nodes(0)))
+        MenuTree_AfterSelect(MenuTree, Nothing)
     End Sub
 #End Region
 #Region "FileFormat_1_1"
