@@ -13,16 +13,48 @@ Public Class SerializationTests
     <InlineData(True)>
     Public Sub BinaryRoundTrip(ByVal compression As Boolean)
         Dim file As String = TempFile()
+        ' A longer file saved before is replaced whole, as if it had not been there.
+        Serializer.Serialize(compression, file, Enumerable.Repeat("A longer menu saved before", 20).ToList())
         Serializer.Serialize(compression, file, New List(Of String) From {"Menu", "Entry 1"})
+        Dim fresh As String = TempFile()
+        Serializer.Serialize(compression, fresh, New List(Of String) From {"Menu", "Entry 1"})
+        Assert.Equal(IO.File.ReadAllBytes(fresh), IO.File.ReadAllBytes(file))
         Dim back As List(Of String) = Serializer.DeSerialize(Of List(Of String))(compression, file)
         Assert.Equal({"Menu", "Entry 1"}, back)
     End Sub
 
+    ''' <summary>
+    ''' A type that notes when a file makes an instance of it.
+    ''' </summary>
+    <Serializable>
+    Public Class Probe
+        Public Shared Made As Boolean
+
+        <Runtime.Serialization.OnDeserialized>
+        Private Sub Done(ByVal context As Runtime.Serialization.StreamingContext)
+            Made = True
+        End Sub
+    End Class
+
     <Fact>
-    Public Sub MissingFileGivesDefaultInstance()
+    Public Sub MissingOrDamagedFilesGiveDefaultInstance()
         Dim fallback As New List(Of Integer) From {7}
         Assert.Same(fallback, Serializer.DeSerialize(TempFile(), fallback))
         Assert.Same(fallback, Serializer.XML.DeSerialize(TempFile(), fallback))
+        ' A damaged file, and a binary one that holds another type, are reported and give it too.
+        Dim damaged As String = TempFile()
+        IO.File.WriteAllText(damaged, "not a list")
+        Dim foreign As String = TempFile()
+        Serializer.Serialize(foreign, New Probe())
+        Ui.Run(Sub()
+                   For Each read As Func(Of List(Of Integer)) In {Function() Serializer.DeSerialize(damaged, fallback), Function() Serializer.XML.DeSerialize(damaged, fallback), Function() Serializer.DeSerialize(foreign, fallback)}
+                       Dim box As Func(Of String) = Ui.AnswerMessageBox(DialogResult.OK)
+                       Assert.Same(fallback, read())
+                       Assert.NotNull(box())
+                   Next
+               End Sub)
+        ' The list is not made of that type, so the file was refused before an instance was made.
+        Assert.False(Probe.Made)
     End Sub
 
     <Fact>

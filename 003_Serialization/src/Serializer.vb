@@ -8,9 +8,10 @@ Imports System.Xml.Serialization
 Public Class Serializer
 
     Public Shared Sub Serialize(Of T)(ByVal compression As Boolean, ByVal path As String, ByVal instance As T)
+        Dim strm As Stream = Nothing
         Try
 
-            Dim strm As Stream = New FileStream(path, FileMode.OpenOrCreate)
+            strm = New FileStream(path, FileMode.Create)
             Dim bin As BinaryFormatter = New BinaryFormatter()
             If compression = True Then
                 strm = New GZipStream(strm, CompressionMode.Compress)
@@ -22,6 +23,8 @@ Public Class Serializer
 
             MessageBox.Show(ex.Message, Application.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Error)
 
+        Finally
+            If strm IsNot Nothing Then strm.Close()
         End Try
     End Sub
 
@@ -30,11 +33,14 @@ Public Class Serializer
     End Sub
 
     Public Shared Function DeSerialize(Of T)(compression As Boolean, ByVal path As String, ByVal defaultInstance As T) As T
-        Dim value As T
+        Dim value As T = defaultInstance
+        Dim strm As Stream = Nothing
         Try
             If Not File.Exists(path) Then Return defaultInstance
-            Dim strm As Stream = New FileStream(path, FileMode.OpenOrCreate)
+            strm = New FileStream(path, FileMode.OpenOrCreate)
             Dim bin As New BinaryFormatter()
+            ' The file may only name the types that T is made of.
+            bin.Binder = New TypeBinder(GetType(T))
             If compression = True Then
                 strm = New GZipStream(strm, CompressionMode.Decompress)
             End If
@@ -42,6 +48,8 @@ Public Class Serializer
             strm.Close()
         Catch ex As Exception
             MessageBox.Show(ex.Message, Application.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Error)
+        Finally
+            If strm IsNot Nothing Then strm.Close()
         End Try
         Return value
     End Function
@@ -58,6 +66,42 @@ Public Class Serializer
         Return DeSerialize(Of T)(compression, path, New T)
     End Function
 
+    ''' <summary>
+    ''' Binds only the types that a root type is made of: itself, its base types, generic arguments,
+    ''' array elements and serialized fields, followed down. A file that names any other type is
+    ''' refused before an instance of it is made.
+    ''' </summary>
+    Private Class TypeBinder
+        Inherits System.Runtime.Serialization.SerializationBinder
+
+        Private ReadOnly _Allowed As New List(Of Type)
+
+        Public Sub New(ByVal root As Type)
+            Allow(root)
+        End Sub
+
+        Private Sub Allow(ByVal t As Type)
+            If t Is Nothing OrElse _Allowed.Contains(t) Then Return
+            _Allowed.Add(t)
+            Allow(t.BaseType)
+            If t.IsArray Then Allow(t.GetElementType())
+            For Each argument As Type In t.GetGenericArguments()
+                Allow(argument)
+            Next
+            For Each field As Reflection.FieldInfo In t.GetFields(Reflection.BindingFlags.Instance Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.NonPublic)
+                If Not field.IsNotSerialized Then Allow(field.FieldType)
+            Next
+        End Sub
+
+        Public Overrides Function BindToType(ByVal assemblyName As String, ByVal typeName As String) As Type
+            Dim assembly As String = New Reflection.AssemblyName(assemblyName).Name
+            For Each t As Type In _Allowed
+                If t.FullName = typeName AndAlso t.Assembly.GetName().Name = assembly Then Return t
+            Next
+            Throw New System.Runtime.Serialization.SerializationException("The file holds the type " & typeName & ", which is not expected here.")
+        End Function
+    End Class
+
 
     Public Class XML
 
@@ -66,10 +110,11 @@ Public Class Serializer
 
                 Dim xs As System.Xml.Serialization.XmlSerializer
                 xs = New System.Xml.Serialization.XmlSerializer(instance.GetType())
-                Dim stw As New StreamWriter(path)
-                xs.Serialize(stw, instance)
-                stw.Flush()
-                stw.Close()
+                Using stw As New StreamWriter(path)
+                    xs.Serialize(stw, instance)
+                    stw.Flush()
+                    stw.Close()
+                End Using
 
             Catch ex As Exception
 
@@ -83,12 +128,14 @@ Public Class Serializer
                 If Not File.Exists(path) Then Return defaultinstance
                 Dim xs As System.Xml.Serialization.XmlSerializer
                 xs = New System.Xml.Serialization.XmlSerializer(GetType(T))
-                Dim stw As New StreamReader(path)
-                DeSerialize = DirectCast(xs.Deserialize(stw), T)
-                stw.Close()
+                Using stw As New StreamReader(path)
+                    DeSerialize = DirectCast(xs.Deserialize(stw), T)
+                    stw.Close()
+                End Using
             Catch ex As Exception
 
                 MessageBox.Show(ex.Message, Application.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Error)
+                Return defaultinstance
 
             End Try
         End Function
