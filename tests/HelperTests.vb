@@ -33,6 +33,14 @@ Public Class HelperTests
         Dim decoder As New PlainCompressedStream(New MemoryStream(encoded.ToArray()), decoded)
         decoder.Decode()
         Assert.Equal(original, decoded.ToArray())
+        ' A width that is no multiple of four splits the last group across the line end.
+        encoded = New MemoryStream()
+        encoder = New PlainCompressedStream(New MemoryStream(original), encoded)
+        encoder.Encode(29)
+        decoded = New MemoryStream()
+        decoder = New PlainCompressedStream(New MemoryStream(encoded.ToArray()), decoded)
+        decoder.Decode()
+        Assert.Equal(original, decoded.ToArray())
     End Sub
 
 End Class

@@ -175,6 +175,48 @@ Public Class MenuDesignerTests
     End Sub
 
     <Fact>
+    Public Sub DeletingTheDefaultOrALinkDestinationKeepsTheMenuWhole()
+        Ui.Run(Sub()
+                   Dim f As frmMain = NewMenu()
+                   Dim first As TreeNode = AddEntry(f, "A")
+                   For Each caption As String In {"B", "C", "Jump"}
+                       f.MenuTree.SelectedNode = f.MenuTree.Nodes(0)
+                       AddEntry(f, caption)
+                   Next
+                   ' Jump links to C; then C and the default A are deleted.
+                   f.LinkToTree.SelectedNode = f.LinkToTree.Nodes(2)
+                   f.MenuTree.SelectedNode = f.MenuTree.Nodes(0).Nodes(2)
+                   f.btnDeleteEntry.PerformClick()
+                   f.MenuTree.SelectedNode = first
+                   f.btnDeleteEntry.PerformClick()
+                   Dim lines As String() = SaveLines(f)
+                   ' B, now first, is the default and the link's destination.
+                   Assert.Contains("Const Menu_default_entry = 1", lines)
+                   Assert.EndsWith(", 1", lines.Single(Function(l) l.StartsWith("   Data Menu_link") AndAlso l.EndsWith(", Jump")).Split("'"c)(0).TrimEnd())
+               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub FunctionsGetIDsNoOtherFunctionHas()
+        Ui.Run(Sub()
+                   Dim f As frmMain = NewMenu()
+                   Dim functions As New List(Of TreeNode)
+                   For Each caption As String In {"A", "B", "C"}
+                       f.MenuTree.SelectedNode = f.MenuTree.Nodes(0)
+                       functions.Add(AddEntry(f, caption))
+                       ' A stops being a function before C becomes one.
+                       If caption = "C" Then
+                           f.MenuTree.SelectedNode = functions(0)
+                           f.SelectEntryType.SelectedItem = "Value"
+                           f.MenuTree.SelectedNode = functions(2)
+                       End If
+                       f.SelectEntryType.SelectedItem = "Function"
+                   Next
+                   Assert.NotEqual(CObj(functions(1)).ChildID, CObj(functions(2)).ChildID)
+               End Sub)
+    End Sub
+
+    <Fact>
     Public Sub EntryTypesReachTheSavedFile()
         Ui.Run(Sub()
                    Dim f As frmMain = SampleMenu()
@@ -272,6 +314,16 @@ Public Class MenuDesignerTests
                    Assert.True(f.CheckBoxEEPROMPreserve.Checked)
                    f.MenuTree.SelectedNode = entries(3)
                    Assert.Equal(7D, f.nmbrFunctionID.Value)
+                   ' A program that has handed out IDs up to 6 opens it: a new function does not get 7.
+                   Dim pool As Reflection.FieldInfo = GetType(frmMain).GetNestedType("MenuNode", Reflection.BindingFlags.NonPublic).GetField("_FunctionIDPool")
+                   pool.SetValue(Nothing, 7)
+                   f.btnNew.PerformClick()
+                   Ui.AnswerFileDialog(f.OpenFileDialog, fileName)
+                   f.btnOpen.PerformClick()
+                   f.MenuTree.SelectedNode = f.MenuTree.Nodes(0).Nodes(0)
+                   AddEntry(f, "More")
+                   f.SelectEntryType.SelectedItem = "Function"
+                   Assert.NotEqual(7D, f.nmbrFunctionID.Value)
                    ' A file without designer data is refused, and left free for the next Save.
                    Dim plain As String = Path.Combine(TempFolder(), "plain.bas")
                    File.WriteAllLines(plain, {"$nocompile", "Const Lcd_width = 16", "' no designer data"})
@@ -349,7 +401,7 @@ Public Class MenuDesignerTests
         File.WriteAllLines(Path.Combine(folder, "main.bas"), {"' demo program", "$regfile = ""m8def.dat""", "Dim Counter As Byte , Speed As Word", "Declare Sub Beep_once()", "",
                                                               "#include ""extra.bas""", "", "Main_loop:", "   Gosub Do_it", "Goto Main_loop", "",
                                                               "Sub Beep_once()", "End Sub", "Do_it:   ' one step", "Gosub Lcd_dim", "Return", "'(", "Hidden:", "')"})
-        File.WriteAllLines(Path.Combine(folder, "extra.bas"), {"Dim Level As Integer", "Sub Refresh_display()", "End Sub"})
+        File.WriteAllLines(Path.Combine(folder, "extra.bas"), {"Dim Level As Integer", "Sub Refresh_display()", "If Pressed(1) = 0 Then Exit Sub", "End Sub"})
         Ui.Run(Sub()
                    Dim f As frmMain = NewMenu()
                    AddEntry(f, "Run")

@@ -585,8 +585,9 @@ Public Class frmMain
             Dim _SelectedNode As MenuNode = DirectCast(MenuTree.SelectedNode, MenuNode)
 
             ' update function ID manager if no longer a function node
-            If SelectEntryType.SelectedItem <> "Function" And _SelectedNode.EntryType = EntryTypeEnum.MenuFunction Then
-                ' Returns one ID to the pool when a function entry becomes another type.
+            If SelectEntryType.SelectedItem <> "Function" And _SelectedNode.EntryType = EntryTypeEnum.MenuFunction AndAlso _SelectedNode.ChildID = MenuNode._FunctionIDPool - 1 Then
+                ' Returns the ID to the pool when the function entry that got the last one becomes
+                ' another type; an earlier ID stays out, as a later function still holds the next.
                 MenuNode._FunctionIDPool -= 1
             End If
 
@@ -643,8 +644,8 @@ Public Class frmMain
                 Case "Back"
                     ' Index 0 re-selects Link, which raises this handler again with the link case.
                     If MenuTree.SelectedNode.Parent Is MenuTree.Nodes(0) Then
-                        ' back entry cannot be added to the root; a function's ID went back to the
-                        ' pool above, so the link case must not return it a second time.
+                        ' back entry cannot be added to the root; a function's ID was handled above,
+                        ' so the link case must not return it to the pool a second time.
                         _SelectedNode.SetType(EntryTypeEnum.MenuLink)
                         SelectEntryType.SelectedIndex = 0
                     Else
@@ -731,6 +732,9 @@ Public Class frmMain
             If MenuTree.Nodes(0).Nodes.Count = 0 Then
                 btnSave.Enabled = False
                 btnSaveAs.Enabled = False
+            ElseIf DirectCast(MenuTree.Nodes(0).Nodes(0), MenuNode).GetDefault() Is Nothing Then
+                ' the default entry went with it, so the first entry becomes the default
+                DirectCast(MenuTree.Nodes(0).Nodes(0), MenuNode).IsDefault = True
             End If
 
             ' update entry caption
@@ -1474,20 +1478,22 @@ Public Class frmMain
             End If
         End While
 
-        Select Case line
-            Case "###DESIGNER###"
-                ' open file version 1.0
-                OpenFileFormat_1_0(_Reader)
-                ' Format 1.0 stores link destinations only as ChildID, so Tag references are
-                ' rebuilt here.
-                UpdateNodeTags() 'create backreferences for links from child IDs
+        Try
+            Select Case line
+                Case "###DESIGNER###"
+                    ' open file version 1.0
+                    OpenFileFormat_1_0(_Reader)
+                    ' Format 1.0 stores link destinations only as ChildID, so Tag references are
+                    ' rebuilt here.
+                    UpdateNodeTags() 'create backreferences for links from child IDs
 
-            Case "###DESIGNER_1_1###"
-                'open file version 1.1
-                OpenFileFormat_1_1(_Reader)
-        End Select
-
-        _ReadStream.Close()
+                Case "###DESIGNER_1_1###"
+                    'open file version 1.1
+                    OpenFileFormat_1_1(_Reader)
+            End Select
+        Finally
+            _ReadStream.Close()
+        End Try
     End Sub
 
 #Region "FileFormat_1_0"
@@ -2076,6 +2082,11 @@ Public Class frmMain
                     End If
 
                 Case EntryTypeEnum.MenuLink ' link entry
+                    ' a destination deleted from the tree falls back to the first entry, the
+                    ' default destination of new links
+                    If DirectCast(_ChildNode.Tag, TreeNode).TreeView Is Nothing Then
+                        _ChildNode.Tag = MenuTree.Nodes(0).Nodes(0)
+                    End If
                     ' write destination node as child
                     _ChildNode.ChildID = DirectCast(_ChildNode.Tag, MenuNode).EntryID
 
@@ -2232,6 +2243,10 @@ Public Class frmMain
 
                 ' read command
                 _ChildNode.ChildID = _CompressedReader.ReadLine
+                ' functions made after loading get IDs above the loaded ones
+                If _ChildNode.EntryType = EntryTypeEnum.MenuFunction AndAlso _ChildNode.ChildID >= MenuNode._FunctionIDPool Then
+                    MenuNode._FunctionIDPool = _ChildNode.ChildID + 1
+                End If
             End If
         Loop
 
@@ -2574,8 +2589,9 @@ Public Class frmMain
 
     Public Function ParseSourceFile(ByVal FileName As String, ByRef ParsedVariableList As List(Of String), ByRef ParsedSubroutineList As List(Of String), Optional ByVal ParseIncludes As Boolean = True) As Boolean
         Dim success As Boolean
+        Dim _ReadStream As FileStream = Nothing
         Try
-            Dim _ReadStream As New FileStream(FileName, FileMode.Open)
+            _ReadStream = New FileStream(FileName, FileMode.Open)
             Dim _Reader As New StreamReader(_ReadStream)
             Dim _currentline As String
             Dim comment_active As Boolean
@@ -2653,9 +2669,9 @@ Public Class frmMain
                     'strictly find subroutines only
                     If _currentline.ToLower().Contains("sub") And Not _currentline.ToLower().Contains("declare") Then
                         index = _currentline.ToLower().IndexOf("sub")
-                        ' Only "sub Name()" headers with empty parentheses are listed; "declare"
-                        ' lines were excluded above.
-                        If (index = 0 OrElse _currentline.Substring(index - 1, 1).Trim() = "") AndAlso _currentline.Contains("(") AndAlso _currentline.Substring(index + 3, 1).Trim() = "" Then
+                        ' Only "sub Name()" headers with empty parentheses after the name are listed;
+                        ' "declare" lines were excluded above, and "End Sub" or "Then Exit Sub" have none.
+                        If (index = 0 OrElse _currentline.Substring(index - 1, 1).Trim() = "") AndAlso _currentline.IndexOf("(") > index + 3 AndAlso _currentline.Substring(index + 3, 1).Trim() = "" Then
                             'candidate
                             If _currentline.Substring(_currentline.IndexOf("(") + 1, _currentline.IndexOf(")") - _currentline.IndexOf("(") - 1).Trim() = "" Then
                                 ParsedSubroutineList.Add(_currentline.Substring(index + 4, _currentline.IndexOf("(") - index - 4).Trim())
@@ -2690,6 +2706,8 @@ Public Class frmMain
             _ReadStream.Close()
         Catch ex As Exception
             success = False
+        Finally
+            If _ReadStream IsNot Nothing Then _ReadStream.Close()
         End Try
         Return success
     End Function

@@ -98,7 +98,8 @@ Module ModulePlainCompressedStream
     End If
    Loop
 
-   ' Writes the last, partly filled line.
+   ' Writes the last, partly filled line, with the characters still carried from the last group.
+   LineTemp += Base64Temp
    If Not LineTemp = vbNullString Then
     OutputWriter.WriteLine(LineTemp)
    End If
