@@ -159,12 +159,18 @@ Public Class UpdateFlowTests
                    Dim parent As New Form()
                    Dim updater As WebUpdater = NewUpdater(parent)
                    Dim atStart As UpdateEventArgs = Nothing
-                   AddHandler updater.SearchCompleted, Sub(s, e) atStart = e
+                   Dim onUiThread As Boolean = False
+                   AddHandler updater.SearchCompleted, Sub(s, e)
+                                                           onUiThread = Not parent.InvokeRequired
+                                                           atStart = e
+                                                       End Sub
                    Dim dialog As System.Windows.Forms.Timer = Ui.WhenOpens("UpdateDialog", Sub(d) d.Close())
                    parent.Show()
                    Assert.True(Ui.WaitFor(Function() atStart IsNot Nothing))
                    dialog.Stop()
                    Assert.Equal(UpdateSearchResult.Error, atStart.SearchResult)
+                   ' The search ran in the background; its end is reported on the form's thread.
+                   Assert.True(onUiThread)
                    Assert.Empty(Application.OpenForms.Cast(Of Form).Where(Function(f) f.GetType().Name = "MessageBoxForm"))
                    Dim box As Func(Of String) = Ui.AnswerMessageBox(DialogResult.OK)
                    updater.SearchManually()

@@ -33,7 +33,18 @@ Public Class WebUpdateDataTests
     <Fact>
     Public Sub ReleaseListKeepsItsReleasesAndFilesThroughXml()
         Dim file As String = Path.GetTempFileName()
-        SampleList().WriteXML(file)
+        ' Written where days come first, read where months do: the date stays the same.
+        Dim list As ReleaseList = SampleList()
+        list.Release.ReleaseDate = New Date(2026, 12, 18, 9, 30, 0)
+        Dim culture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+        Try
+            Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
+            list.WriteXML(file)
+            Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("en-US")
+            Assert.Equal(New Date(2026, 12, 18, 9, 30, 0), ReleaseList.FromFile(file).Release.ReleaseDate)
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = culture
+        End Try
         AssertSample(ReleaseList.FromFile(file))
         AssertSample(ReleaseList.FromXML(IO.File.ReadAllText(file)))
         Using reader As New StreamReader(file)
@@ -83,8 +94,8 @@ Public Class WebUpdateDataTests
     <Fact>
     Public Sub ReleaseVersionParsesComparesAndPersists()
         Dim v As New ReleaseVersion("1.2")
-        Assert.Equal("1.2.-1.-1", v.ToString())
-        Assert.ThrowsAny(Of Exception)(Sub() v.ToSystemVersion())
+        Assert.Equal("1.2.0.0", v.ToString())
+        Assert.Equal(New Version(1, 2, 0, 0), v.ToSystemVersion())
         Dim w As New ReleaseVersion("3", "0", "1", "9")
         Assert.Equal(New Version(3, 0, 1, 9), w.ToSystemVersion())
         Assert.True(New Release With {.Version = w}.IsNewer(New Version(3, 0, 1, 8)))
@@ -149,6 +160,16 @@ Public Class WebUpdateDataTests
                    Assert.Equal("Loading", bar.GetText())
                    bar.Value = 99
                    Assert.Equal(30, bar.Value)
+                   ' An empty range shows 0 %, and painting leaves the caller's Graphics usable.
+                   bar.Caption = ""
+                   bar.ShowPercentage = True
+                   bar.Maximum = 10
+                   bar.Value = 10
+                   Assert.Equal("a - 0%!", bar.GetText())
+                   Using image As New Bitmap(bar.Width, bar.Height), g As Graphics = Graphics.FromImage(image)
+                       Ui.Invoke(bar, "OnPaint", New PaintEventArgs(g, bar.ClientRectangle))
+                       g.Clear(Color.White)
+                   End Using
                End Sub)
     End Sub
 

@@ -262,9 +262,12 @@ Public Class Release
         request.Method = "GET"
         response = request.GetResponse()
         reader = New StreamReader(response.GetResponseStream())
-        FromURL = FromStream(reader)
-        response.Close()
-        reader.Close()
+        Try
+            FromURL = FromStream(reader)
+        Finally
+            response.Close()
+            reader.Close()
+        End Try
     End Function
 
     Public Shared Shadows Function FromFile(ByVal filename As String) As Release
@@ -317,9 +320,9 @@ Public Class Release
         Next
 
         newNode.AppendChild(Serializer.XML.Aid.ToNode(_Name, "Name", doc))
-        ' Written with the current culture's date format and read back with CDate, so a file must
-        ' be read under a culture that parses that format.
-        newNode.AppendChild(Serializer.XML.Aid.ToNode(_ReleaseDate.ToString, "Date", doc))
+        ' Written and read in the invariant culture's format, so a file reads the same under any
+        ' culture.
+        newNode.AppendChild(Serializer.XML.Aid.ToNode(_ReleaseDate.ToString(Globalization.CultureInfo.InvariantCulture), "Date", doc))
         newNode.AppendChild(Serializer.XML.Aid.ToNode(_Version.ToString, "Version", doc))
         newNode.AppendChild(filenode)
         newNode.AppendChild(Serializer.XML.Aid.ToNode(_Comment, "Comment", doc))
@@ -348,7 +351,7 @@ Public Class Release
                 Case "Name"
                     Rtn.Name = Serializer.XML.Aid.NodeToString(newnode)
                 Case "Date"
-                    Rtn.ReleaseDate = CDate(Serializer.XML.Aid.NodeToString(newnode))
+                    Rtn.ReleaseDate = Date.Parse(Serializer.XML.Aid.NodeToString(newnode), Globalization.CultureInfo.InvariantCulture)
                 Case "Version"
                     ' The text needs at least major.minor, otherwise the constructor throws.
                     Rtn.Version = New ReleaseVersion(Serializer.XML.Aid.NodeToString(newnode))

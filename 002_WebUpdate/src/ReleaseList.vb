@@ -98,10 +98,12 @@ Public Class ReleaseList
 
         'Serialize the returned data to the object
         Dim access As New StreamReader(resp.GetResponseStream())
-        filedata = ReleaseList.FromStream(access)
-
-        resp.Close()
-        access.Close()
+        Try
+            filedata = ReleaseList.FromStream(access)
+        Finally
+            resp.Close()
+            access.Close()
+        End Try
         Return filedata
     End Function
 
@@ -231,10 +233,13 @@ Public Class ReleaseList
 
         Dim access As New StreamReader(resp.GetResponseStream())
 
-        Dim content As String = access.ReadToEnd()
-
-        access.Close()
-        resp.Close()
+        Dim content As String
+        Try
+            content = access.ReadToEnd()
+        Finally
+            access.Close()
+            resp.Close()
+        End Try
 
         Return content
     End Function

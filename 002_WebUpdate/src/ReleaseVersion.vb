@@ -18,7 +18,7 @@ Public Class ReleaseVersion
 
 #Region "Felder und Routinen"
     ''' <summary>
-    ''' Four components. A string with only two or three parts leaves the missing ones at -1, not 0.
+    ''' Four components. A string with only two or three parts leaves the missing ones at 0.
     ''' </summary>
     Private _Major As Integer
     Private _Minor As Integer
@@ -95,12 +95,12 @@ Public Class ReleaseVersion
     ''' </summary>
     Public Sub New(ByVal version As String)
         ' Needs two to four numeric parts, otherwise System.Version throws. Example: "1.2" gives
-        ' build -1 and revision -1.
+        ' build 0 and revision 0, where System.Version has -1.
         Dim v As New System.Version(version)
         _Major = v.Major
         _Minor = v.Minor
-        _Build = v.Build
-        _Revision = v.Revision
+        _Build = Math.Max(v.Build, 0)
+        _Revision = Math.Max(v.Revision, 0)
     End Sub
 
     ''' <summary>
@@ -110,8 +110,8 @@ Public Class ReleaseVersion
         Dim relv As New ReleaseVersion
         relv.Major = v.Major
         relv.Minor = v.Minor
-        relv.Build = v.Build
-        relv.Revision = v.Revision
+        relv.Build = Math.Max(v.Build, 0)
+        relv.Revision = Math.Max(v.Revision, 0)
         Return relv
     End Function
 
@@ -147,8 +147,7 @@ Public Class ReleaseVersion
     ''' </summary>
     Public Function ToSystemVersion() As System.Version
 
-        ' Round-trips through the text, so it throws when a component is negative, e.g. the -1
-        ' left by a two-part string.
+        ' Round-trips through the text, so it throws when a component is negative.
         Return New System.Version(Me.ToString)
 
     End Function
@@ -224,7 +223,7 @@ Public Class ReleaseVersionConverter
     Inherits ExpandableObjectConverter
 
     Public Overrides Function CanConvertTo(ByVal context As ITypeDescriptorContext, ByVal destinationType As Type) As Boolean
-        If destinationType Is GetType(ReleaseVersion) Then
+        If destinationType Is GetType(String) Then
             Return True
         End If
         Return MyBase.CanConvertTo(context, destinationType)
@@ -252,7 +251,6 @@ Public Class ReleaseVersionConverter
                 ' Parse failures are rethrown as ArgumentException carrying the rejected text.
                 Return New ReleaseVersion(CType(Value, String))
             Catch ex As Exception
-                MsgBox("Test")
                 Throw New ArgumentException("'" + CStr(Value) + "' kann nicht in Typ ReleaseVersion konvertiert werden")
             End Try
         End If

@@ -85,9 +85,13 @@ Public Class WebAid
         ' exceptions.
         Dim response As WebResponse = request.GetResponse()
         Dim data As StreamReader = New StreamReader(response.GetResponseStream())
-        Dim strResponse As String = data.ReadToEnd()
-        data.Close()
-        response.Close()
+        Dim strResponse As String
+        Try
+            strResponse = data.ReadToEnd()
+        Finally
+            data.Close()
+            response.Close()
+        End Try
         Return strResponse
     End Function
 

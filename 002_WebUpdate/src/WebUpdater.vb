@@ -883,6 +883,8 @@ Public Class WebUpdater
                     Me._Download.DownloadDirectory = fi.DirectoryName
                     Me._Download.Files(0).LocalPath = DateiDialog.FileName
                     Me._Download.Start()
+                Else
+                    Me.onDownloadFinished(Me, New DownloadEventArgs(False, True))
                 End If
             End If
         ElseIf Me._StorageDirectory = StorageLocation.Temp Then
@@ -926,6 +928,11 @@ Public Class WebUpdater
     End Sub
 
     Friend Overridable Sub onSearchCompleted(sender As Object, e As UpdateEventArgs)
+        ' The search in the background ends on a pool thread; the handlers run on the form's.
+        If Me._ParentForm IsNot Nothing AndAlso Me._ParentForm.InvokeRequired Then
+            Me._ParentForm.Invoke(New Action(Of Object, UpdateEventArgs)(AddressOf Me.onSearchCompleted), sender, e)
+            Return
+        End If
         RaiseEvent SearchCompleted(sender, e)
     End Sub
 
@@ -963,7 +970,7 @@ Public Class WebUpdater
         If Me._InstalledVersion.ToLower = "system" Then
             Return My.Application.Info.Version
         ElseIf Me._InstalledVersion.ToLower = "file" Then
-            Return ReleaseVersion.Load(Me._VersionFile).ToSystemVersion
+            Return ReleaseVersion.Load(Path.Combine(My.Application.Info.DirectoryPath, Me._VersionFile)).ToSystemVersion
         Else
             Return New System.Version(Me._InstalledVersion)
         End If

@@ -85,12 +85,12 @@ Public Class XProgressBar
             Dim NewValueRect As Rectangle = Me.ClientRectangle
             Dim OldValueRect As Rectangle = Me.ClientRectangle
 
-            '// Calculate the percentage of the current value.
-            Dim Percent As Single = CSng(Me._Value - Me._Minimum) / CSng(Me._Maximum - Me._Minimum)
+            '// Calculate the percentage of the current value; an empty range counts as 0 %.
+            Dim Percent As Single = CSng(Me._Value - Me._Minimum) / CSng(Math.Max(Me._Maximum - Me._Minimum, 1))
             '// Calculate the size to fill into the progress bar.
             NewValueRect.Width = CInt(NewValueRect.Width * Percent)
             '// Calculate the percentage of the old value.
-            Percent = CSng(OldValue - Me._Minimum) / CSng(Me._Maximum - Me._Minimum)
+            Percent = CSng(OldValue - Me._Minimum) / CSng(Math.Max(Me._Maximum - Me._Minimum, 1))
             '// Calculate the size to fill into the progress bar.
             OldValueRect.Width = CInt(OldValueRect.Width * Percent)
 
@@ -107,8 +107,10 @@ Public Class XProgressBar
             End If
             Invalidate(Update)
 
-            '// Measure the text.
+            '// Measure the old and the new text; the wider one covers both.
             Dim CurrSize As SizeF = Me.MeasureString(CurrText)
+            Dim NewTextSize As SizeF = Me.MeasureString(Me.GetText())
+            CurrSize = New SizeF(Math.Max(CurrSize.Width, NewTextSize.Width), Math.Max(CurrSize.Height, NewTextSize.Height))
 
             '// Then, invalidate the rectangle of the text so 
             '// it gets redrawn.
@@ -244,6 +246,7 @@ Public Class XProgressBar
     End Sub
 
     Protected Overrides Sub OnResize(ByVal e As EventArgs)
+        MyBase.OnResize(e)
         Invalidate()
     End Sub
 
@@ -254,8 +257,8 @@ Public Class XProgressBar
 
         Dim Brush As New SolidBrush(Me._ProgressBarColor)
 
-        '// First, draw the bar.
-        Dim Percent As Single = CSng(Me._Value - Me._Minimum) / CSng(Me._Maximum - Me._Minimum)
+        '// First, draw the bar; an empty range counts as 0 %.
+        Dim Percent As Single = CSng(Me._Value - Me._Minimum) / CSng(Math.Max(Me._Maximum - Me._Minimum, 1))
         '// Calculate the size to fill into the progress bar.
         Dim NewValueRect As Rectangle = Me.ClientRectangle
         NewValueRect.Width = CInt(NewValueRect.Width * Percent)
@@ -273,7 +276,6 @@ Public Class XProgressBar
         DrawString(g)
 
         Brush.Dispose()
-        g.Dispose()
     End Sub
 
 #Region "Methods"
@@ -293,7 +295,7 @@ Public Class XProgressBar
     End Function
 
     Public Function GetPercentage() As Single
-        Return CSng(CDbl(Me._Value - Me._Minimum) / CDbl(Me._Maximum - Me._Minimum) * 100)
+        Return CSng(CDbl(Me._Value - Me._Minimum) / CDbl(Math.Max(Me._Maximum - Me._Minimum, 1)) * 100)
     End Function
 
     Private Sub Draw3DBorder(ByVal g As Graphics)
@@ -313,6 +315,7 @@ Public Class XProgressBar
     Private Sub DrawSingleBorder(ByVal g As Graphics)
         Dim Pen As New Pen(Brushes.Black, 0.25)
         Dim PenWidth As Integer = CInt(Pen.Width)
+        Pen.Dispose()
         g.DrawLine(Pens.Black, New Point(Me.ClientRectangle.Left, Me.ClientRectangle.Top), _
                 New Point(Me.ClientRectangle.Width - PenWidth, Me.ClientRectangle.Top))
         g.DrawLine(Pens.Black, New Point(Me.ClientRectangle.Left, Me.ClientRectangle.Top), _
@@ -330,17 +333,21 @@ Public Class XProgressBar
         Dim CurrSize As SizeF = Me.MeasureString(Me.GetText())
 
         '// Draw the text.
+        Dim TextBrush As New SolidBrush(Me.ForeColor)
         g.DrawString(Me.GetText(), Me.Font, _
-            New SolidBrush(Me.ForeColor), (Me.Width - CurrSize.Width) / 2, (Me.Height - CurrSize.Height) / 2)
+            TextBrush, (Me.Width - CurrSize.Width) / 2, (Me.Height - CurrSize.Height) / 2)
+        TextBrush.Dispose()
     End Sub
 
     Private Function MeasureString(ByVal text As String) As SizeF
         '// Create a graphics so we can measure the string.
-        Dim g As Graphics = Graphics.FromImage( _
-            New Bitmap(1, 1))
+        Dim b As New Bitmap(1, 1)
+        Dim g As Graphics = Graphics.FromImage(b)
 
         '// Measure the size of the string.
-        Return g.MeasureString(text, Me.Font)
+        MeasureString = g.MeasureString(text, Me.Font)
+        g.Dispose()
+        b.Dispose()
     End Function
 
 #End Region
