@@ -422,7 +422,7 @@ Public Class MenuDesignerTests
 
     <Fact>
     Public Sub WriteVersionWritesVersionInfoAndEnds()
-        Dim exe As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "..", "001_WindowsApplication", "src", "bin", "Debug", "WindowsApplication.exe"))
+        Dim exe As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "..", "WindowsApplication", "src", "bin", "Debug", "WindowsApplication.exe"))
         Dim info As String = Path.GetFullPath(Path.Combine(Path.GetDirectoryName(exe), "..", "..", "..", "scripts", "VersionInfo.iss"))
         File.Delete(info)
         Dim program As Process = Process.Start(New ProcessStartInfo("mono", """" & exe & """ /writeversion") With {.UseShellExecute = False})
