@@ -349,7 +349,7 @@ Public Class MenuDesignerTests
                    Dim y As Integer = CInt(Ui.Field(table, "YOffset")) + CInt(Ui.Field(table, "YCellSize")) * 3 \ 2
                    Cursor.Position = table.imgFontTable.PointToScreen(New Point(x, y))
                    Ui.Invoke(table, "imgFontTable_MouseMove", table.imgFontTable, Nothing)
-                   Ui.Invoke(table, "PictureBox1_Click", table.imgFontTable, EventArgs.Empty)
+                   Ui.Invoke(table, "imgFontTable_Click", table.imgFontTable, EventArgs.Empty)
                    Assert.Equal(New Point(x, y), table.imgFontTable.PointToClient(Cursor.Position))
                    Assert.Equal("b7-b4: 0100", table.lblSelectedX.Text)
                    Assert.Equal("b3-b0: 0001", table.lblSelectedY.Text)

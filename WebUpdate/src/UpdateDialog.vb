@@ -30,7 +30,7 @@ Public Class UpdateDialog
         Me.Text = _wU.Messages.UpdateDialogCaption
         MessageLabel.Text = _wU.Messages.NewVersionAvailable
 
-        With _WU.UpdateList.Release
+        With _wU.UpdateList.Release
             AppNameLabel.Text = .Name
         End With
 
@@ -76,7 +76,7 @@ Public Class UpdateDialog
         End If
     End Sub
 
-    Private Sub OptionButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Options_MenuItem.Click
+    Private Sub Options_MenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Options_MenuItem.Click
         Try
             If Not _wU.OptionDialog Is Nothing Then
                 _wU.OptionDialog.ShowDialog(Me)
@@ -109,7 +109,7 @@ Public Class UpdateDialog
         End Try
     End Sub
 
-    Private Sub Start_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles StartButton.Click
+    Private Sub StartButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles StartButton.Click
         If _wU.ShowLicenseDialog Then
             Dim licensedialog As New LicenseDialog
             licensedialog.AppName = _wU.UpdateList.Release.Name
@@ -134,11 +134,11 @@ Public Class UpdateDialog
     End Sub
 
     Private Sub DownloadProgressChanged(ByVal sender As Object, ByVal e As DownloadProgressEventArgs)
-        If _WU.UpdateList.Release.Files.Count > 1 Then
+        If _wU.UpdateList.Release.Files.Count > 1 Then
             'Update more than one file
 
             Speed_Label.Text = CInt(e.Speed / 1024).ToString & " kB/s"
-            DownloadSize_Label.Text = WebAid.FileSizeToString(CInt(e.BytesReceived), 1) & " / " & WebAid.FileSizeToString(CInt(_WU.Download.Size), 1)
+            DownloadSize_Label.Text = WebAid.FileSizeToString(CInt(e.BytesReceived), 1) & " / " & WebAid.FileSizeToString(CInt(_wU.Download.Size), 1)
             DownloadProgressBar.Value = e.Progress
             FileProgressBar.Value = e.FileProgress
             DownloadProgressBar.Prefix = ""
@@ -147,7 +147,7 @@ Public Class UpdateDialog
             'Update just one file
 
             Speed_Label.Text = CInt(e.Speed / 1024).ToString & " kB/s"
-            DownloadSize_Label.Text = WebAid.FileSizeToString(CInt(e.BytesReceived), 1) & " / " & WebAid.FileSizeToString(CInt(_WU.Download.Size), 1)
+            DownloadSize_Label.Text = WebAid.FileSizeToString(CInt(e.BytesReceived), 1) & " / " & WebAid.FileSizeToString(CInt(_wU.Download.Size), 1)
             DownloadProgressBar.Value = e.Progress
             DownloadProgressBar.Prefix = If(e.FileName.Length > 40, e.FileName.Substring(0, 37) & "...", e.FileName) & " - "
         End If
@@ -156,7 +156,7 @@ Public Class UpdateDialog
     Private Sub DownloadComplete(ByVal sender As Object, ByVal e As WebUpdate.DownloadEventArgs)
         _DownloadResult = e
         If e.Success And Not e.Canceled Then
-            MessageLabel.Text = _WU.Messages.ExitAndInstall
+            MessageLabel.Text = _wU.Messages.ExitAndInstall
             SeparatorLabel.Visible = False
             HideProgress()
             Cancel_Button.Visible = False
@@ -165,18 +165,18 @@ Public Class UpdateDialog
             Me.AcceptButton = InstallButton
         Else
             If e.Canceled Then
-                MessageLabel.Text = _WU.Messages.DownloadCanceledByUser
-                If Not _WU.SaveAsDialog Then
-                    _WU.Download.DeleteDownloadDirectory(False)
+                MessageLabel.Text = _wU.Messages.DownloadCanceledByUser
+                If Not _wU.SaveAsDialog Then
+                    _wU.Download.DeleteDownloadDirectory(False)
                 End If
             Else
-                MessageLabel.Text = _WU.Messages.DownloadCanceled
+                MessageLabel.Text = _wU.Messages.DownloadCanceled
             End If
             SeparatorLabel.Visible = False
             HideProgress()
             Cancel_Button.Visible = False
             InstallButton.Visible = True
-            InstallButton.Text = _WU.Messages.InstallButtonTextAfterCancelation
+            InstallButton.Text = _wU.Messages.InstallButtonTextAfterCancelation
             Me.AcceptButton = InstallButton
         End If
 
@@ -191,7 +191,7 @@ Public Class UpdateDialog
 
             'Execute Task
             Try
-                Process.Start(_WU.Download.Files.Item(_wU.UpdateList.Release.ExecutableIndex).LocalPath)
+                Process.Start(_wU.Download.Files.Item(_wU.UpdateList.Release.ExecutableIndex).LocalPath)
             Catch ex As Exception
                 MsgBox(ex.Message, MsgBoxStyle.Exclamation)
             End Try
@@ -202,34 +202,34 @@ Public Class UpdateDialog
         End If
     End Sub
 
-    Private Sub DiesesUpdateIgnorierenToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Ignore_MenuItem.Click
-        Dim result As MsgBoxResult = MsgBox(_WU.Messages.IgnoreThisVersion, MsgBoxStyle.YesNo)
+    Private Sub Ignore_MenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Ignore_MenuItem.Click
+        Dim result As MsgBoxResult = MsgBox(_wU.Messages.IgnoreThisVersion, MsgBoxStyle.YesNo)
         If result = MsgBoxResult.No Then Exit Sub
-        _WU.IgnoreVersion(_WU.Release.Version.ToString)
+        _wU.IgnoreVersion(_wU.Release.Version.ToString)
     End Sub
 
-    Private Sub IgnoriertesUpdateZurücksetzenToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ResetIgnored_MenuItem.Click
-        _WU.ResetIgnoredVersion()
+    Private Sub ResetIgnored_MenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ResetIgnored_MenuItem.Click
+        _wU.ResetIgnoredVersion()
     End Sub
 
-    Private Sub OrdnerFürGeladeneUpdatesÖffnenToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles OpenFolder_MenuItem.Click
+    Private Sub OpenFolder_MenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles OpenFolder_MenuItem.Click
         Try
-            Process.Start(_WU.Download.DownloadDirectory)
+            Process.Start(_wU.Download.DownloadDirectory)
         Catch ex As Exception
             MsgBox(ex.Message, MsgBoxStyle.Critical)
         End Try
     End Sub
 
-    Private Sub ExtrasToolStripMenuItem_DropDownOpening(ByVal sender As Object, ByVal e As System.EventArgs) Handles Tools_MenuItem.DropDownOpening
+    Private Sub Tools_MenuItem_DropDownOpening(ByVal sender As Object, ByVal e As System.EventArgs) Handles Tools_MenuItem.DropDownOpening
         If Not System.IO.File.Exists(WebUpdate.WebUpdater.IgnoredVersionFile) Then
             ResetIgnored_MenuItem.Enabled = False
         Else
             ResetIgnored_MenuItem.Enabled = True
         End If
 
-        If Not _WU.IgnoredVersion = "None" Then
-            Dim ignoredversion As New Version(_WU.IgnoredVersion)
-            If Object.Equals(ignoredversion, _WU.Release.Version.ToSystemVersion) Then
+        If Not _wU.IgnoredVersion = "None" Then
+            Dim ignoredversion As New Version(_wU.IgnoredVersion)
+            If Object.Equals(ignoredversion, _wU.Release.Version.ToSystemVersion) Then
                 Ignore_MenuItem.Enabled = False
             Else
                 Ignore_MenuItem.Enabled = True
@@ -238,10 +238,10 @@ Public Class UpdateDialog
             Ignore_MenuItem.Enabled = True
         End If
 
-        If _WU.Download Is Nothing Then
+        If _wU.Download Is Nothing Then
             OpenFolder_MenuItem.Enabled = False
         Else
-            If _WU.Download.DownloadDirectory = "" Then
+            If _wU.Download.DownloadDirectory = "" Then
                 OpenFolder_MenuItem.Enabled = False
             Else
                 OpenFolder_MenuItem.Enabled = True
@@ -265,7 +265,7 @@ Public Class UpdateDialog
         HomepageLabel.Visible = False
         CommentTextBox.Visible = False
 
-        If _WU.UpdateList.Release.Files.Count > 1 Then
+        If _wU.UpdateList.Release.Files.Count > 1 Then
             DownloadProgressBar.Visible = True
             FileProgressBar.Visible = True
             Speed_Label.Visible = True

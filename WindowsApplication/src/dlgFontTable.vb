@@ -51,7 +51,7 @@ Public Class dlgFontTable
         End If
     End Sub
 
-    Private Sub PictureBox1_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles imgFontTable.Click
+    Private Sub imgFontTable_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles imgFontTable.Click
         Dim HexVal As Byte
         Dim pntMouse As Point = imgFontTable.PointToClient(Cursor.Position) 'get current cursor position
 
