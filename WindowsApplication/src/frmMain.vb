@@ -1336,7 +1336,7 @@ Public Class frmMain
         Dim _SourceNode As MenuNode
 
         _TargetTree = DirectCast(sender, TreeView)
-        _MousePoint = DirectCast(sender, TreeView).PointToClient(New Point(e.X, e.Y))
+        _MousePoint = _TargetTree.PointToClient(New Point(e.X, e.Y))
         _TargetNode = _TargetTree.GetNodeAt(_MousePoint)
 
         ' The hovered node becomes the selection, which TreeView_DragDrop then uses as the drop
@@ -1577,51 +1577,51 @@ Public Class frmMain
 
         ' ASCII encoding turns any non-ASCII character in captions or settings into '?' in the
         ' generated tables. The embedded designer blob keeps the UTF-8 text.
-        Dim _Writer2 As New StreamWriter(_WriteStream, Encoding.ASCII)
+        Dim _FileWriter As New StreamWriter(_WriteStream, Encoding.ASCII)
 
         ' dump compressed intermediate stream to file
         _CompressedStream.Position = 0 ' reset position to start of stream
         _CompressedReader = New StreamReader(_CompressedStream, Encoding.UTF8)
 
         'write compiler directives
-        _Writer2.WriteLine("$nocompile" & vbNewLine)
+        _FileWriter.WriteLine("$nocompile" & vbNewLine)
 
         ' write compiler constants
-        _Writer2.WriteLine("Const Lcd_width = " & DirectCast(MenuTree.Nodes(0), MenuRootNode).LCDWidth)
-        _Writer2.WriteLine("Const Lcd_bar_style = " & DirectCast(MenuTree.Nodes(0), MenuRootNode).LCDBarStyle)
-        _Writer2.WriteLine("Const Lcd_bit_display_off = """ & DirectCast(MenuTree.Nodes(0), MenuRootNode).LCDOffText & """")
-        _Writer2.WriteLine("Const Lcd_bit_display_on = """ & DirectCast(MenuTree.Nodes(0), MenuRootNode).LCDOnText & """" & vbNewLine)
+        _FileWriter.WriteLine("Const Lcd_width = " & DirectCast(MenuTree.Nodes(0), MenuRootNode).LCDWidth)
+        _FileWriter.WriteLine("Const Lcd_bar_style = " & DirectCast(MenuTree.Nodes(0), MenuRootNode).LCDBarStyle)
+        _FileWriter.WriteLine("Const Lcd_bit_display_off = """ & DirectCast(MenuTree.Nodes(0), MenuRootNode).LCDOffText & """")
+        _FileWriter.WriteLine("Const Lcd_bit_display_on = """ & DirectCast(MenuTree.Nodes(0), MenuRootNode).LCDOnText & """" & vbNewLine)
 
-        _Writer2.WriteLine("Const Menu_entries_count = " & MenuNode.EntryCount)
-        _Writer2.WriteLine("Const Menu_default_entry = " & DirectCast(MenuTree.Nodes(0).Nodes(0), MenuNode).GetDefault().EntryID & vbNewLine)
+        _FileWriter.WriteLine("Const Menu_entries_count = " & MenuNode.EntryCount)
+        _FileWriter.WriteLine("Const Menu_default_entry = " & DirectCast(MenuTree.Nodes(0).Nodes(0), MenuNode).GetDefault().EntryID & vbNewLine)
 
-        _Writer2.WriteLine("Const Menu_values_use = " & MenuNode.UseValues)
-        _Writer2.WriteLine("Const Menu_values_edit_use = " & MenuNode.UseEditValues)
-        _Writer2.WriteLine("Const Menu_eeprom_preserve_use = " & MenuNode.UseEEPROMPreserve)
-        _Writer2.WriteLine("Const Menu_values_count = " & MenuNode.ValueCount)
-        _Writer2.WriteLine("Const Menu_value_bit_count = " & MenuNode.ValueBitCount)
-        _Writer2.WriteLine("Const Menu_value_byte_count = " & MenuNode.ValueByteCount)
-        _Writer2.WriteLine("Const Menu_value_word_count = " & MenuNode.ValueWordCount)
-        _Writer2.WriteLine("Const Menu_value_integer_count = " & MenuNode.ValueIntegerCount)
-        _Writer2.WriteLine("Const Menu_value_dword_count = " & MenuNode.ValueDWordCount)
-        _Writer2.WriteLine("Const Menu_value_long_count = " & MenuNode.ValueLongCount)
-        _Writer2.WriteLine("Const Menu_value_single_count = " & MenuNode.ValueSingleCount)
-        _Writer2.WriteLine("Const Menu_value_double_count = " & MenuNode.ValueDoubleCount)
-        _Writer2.WriteLine("Const Menu_value_string_count = " & MenuNode.ValueStringCount & vbNewLine)
+        _FileWriter.WriteLine("Const Menu_values_use = " & MenuNode.UseValues)
+        _FileWriter.WriteLine("Const Menu_values_edit_use = " & MenuNode.UseEditValues)
+        _FileWriter.WriteLine("Const Menu_eeprom_preserve_use = " & MenuNode.UseEEPROMPreserve)
+        _FileWriter.WriteLine("Const Menu_values_count = " & MenuNode.ValueCount)
+        _FileWriter.WriteLine("Const Menu_value_bit_count = " & MenuNode.ValueBitCount)
+        _FileWriter.WriteLine("Const Menu_value_byte_count = " & MenuNode.ValueByteCount)
+        _FileWriter.WriteLine("Const Menu_value_word_count = " & MenuNode.ValueWordCount)
+        _FileWriter.WriteLine("Const Menu_value_integer_count = " & MenuNode.ValueIntegerCount)
+        _FileWriter.WriteLine("Const Menu_value_dword_count = " & MenuNode.ValueDWordCount)
+        _FileWriter.WriteLine("Const Menu_value_long_count = " & MenuNode.ValueLongCount)
+        _FileWriter.WriteLine("Const Menu_value_single_count = " & MenuNode.ValueSingleCount)
+        _FileWriter.WriteLine("Const Menu_value_double_count = " & MenuNode.ValueDoubleCount)
+        _FileWriter.WriteLine("Const Menu_value_string_count = " & MenuNode.ValueStringCount & vbNewLine)
 
         If (MenuNode.UseEEPROMPreserve) Then
-            _Writer2.WriteLine("Const Menu_eeprom_checksum = " & MenuNode.EEPROMChecksum)
-            _Writer2.WriteLine("Const Menu_eeprom_size = " & MenuNode.EEPROMSize & vbNewLine)
+            _FileWriter.WriteLine("Const Menu_eeprom_checksum = " & MenuNode.EEPROMChecksum)
+            _FileWriter.WriteLine("Const Menu_eeprom_size = " & MenuNode.EEPROMSize & vbNewLine)
         End If
 
         ' The data tables below are jumped over, so including this file ahead of program code does
         ' not execute into the Data lines.
-        _Writer2.WriteLine("Goto Menu_data_jumpover" & vbNewLine)
+        _FileWriter.WriteLine("Goto Menu_data_jumpover" & vbNewLine)
 
-        _Writer2.WriteLine("Menu_entries:")
-        _Writer2.WriteLine("   ' Type, Text ID, Before, Next, Child")
+        _FileWriter.WriteLine("Menu_entries:")
+        _FileWriter.WriteLine("   ' Type, Text ID, Before, Next, Child")
 
-        Dim _Line2 As String = ""
+        Dim _Line As String = ""
         ' Rows are looked up by EntryID 1 to EntryCount. This relies on UpdateNodeIndexes having
         ' made the IDs contiguous, so row order equals EntryID order.
         For _Index = 1 To MenuNode.EntryCount
@@ -1630,48 +1630,48 @@ Public Class frmMain
                 ' create line
                 Select Case _Node.EntryType
                     Case EntryTypeEnum.MenuExit
-                        _Line2 = "Menu_exit, "
+                        _Line = "Menu_exit, "
                     Case EntryTypeEnum.MenuFunction
-                        _Line2 = "Menu_function, "
+                        _Line = "Menu_function, "
                     Case EntryTypeEnum.MenuLink
-                        _Line2 = "Menu_link, "
+                        _Line = "Menu_link, "
                     Case EntryTypeEnum.MenuValue
-                        _Line2 = "Menu_value, "
+                        _Line = "Menu_value, "
                     ' A back entry is emitted as a plain link whose child is the parent entry.
                     Case EntryTypeEnum.MenuBack
-                        _Line2 = "Menu_link, "
+                        _Line = "Menu_link, "
 
                 End Select
-                _Line2 = "   Data " & _Line2 & _Node.TextID & ", " & _Node.BeforeID & ", " & _Node.NextID & ", " & _Node.ChildID
+                _Line = "   Data " & _Line & _Node.TextID & ", " & _Node.BeforeID & ", " & _Node.NextID & ", " & _Node.ChildID
 
                 ' pad line for comments
-                _Line2 = _Line2 & RepeatString(" ", 60 - (Len(_Line2))) & "' " & _Index & ", " & _Node.Text
+                _Line = _Line & RepeatString(" ", 60 - (Len(_Line))) & "' " & _Index & ", " & _Node.Text
 
                 If _Node.ReadOnlyValue Then
-                    _Line2 = _Line2 & ", read only"
+                    _Line = _Line & ", read only"
                 End If
 
-                _Writer2.WriteLine(_Line2)
+                _FileWriter.WriteLine(_Line)
             End If
         Next
 
         ' write string table
-        _Writer2.WriteLine(vbNewLine & "Menu_string_constants:")
+        _FileWriter.WriteLine(vbNewLine & "Menu_string_constants:")
 
         ' _StringCount now holds the number of distinct captions. Rows are written in slot order,
         ' so row n holds the text for TextID n, counting from 0.
         For _Index = 0 To (_StringCount - 1)
-            _Line2 = "   Data """ & _StringIndex(_Index) & """"
+            _Line = "   Data """ & _StringIndex(_Index) & """"
 
             ' pad line for comments
-            _Line2 = _Line2 & RepeatString(" ", 60 - (Len(_Line2))) & "' " & _Index
-            _Writer2.WriteLine(_Line2)
+            _Line = _Line & RepeatString(" ", 60 - (Len(_Line))) & "' " & _Index
+            _FileWriter.WriteLine(_Line)
         Next
 
         ' write values
         If MenuNode.UseValues Then
-            _Writer2.WriteLine(vbNewLine & "Menu_values:")
-            _Writer2.WriteLine("   ' Type, Value Child, Step/ReadOnly (if 0), Min, Max, [Init value]")
+            _FileWriter.WriteLine(vbNewLine & "Menu_values:")
+            _FileWriter.WriteLine("   ' Type, Value Child, Step/ReadOnly (if 0), Min, Max, [Init value]")
 
             ' From here it only numbers value rows for the trailing comments.
             _StringCount = 0
@@ -1680,7 +1680,7 @@ Public Class frmMain
                 _Node = DirectCast(MenuTree.Nodes(0).Nodes(0), MenuNode).GetNodeByIndex(_Index)
                 If _Node.EntryType = EntryTypeEnum.MenuValue Then
                     _StringCount = _StringCount + 1
-                    _Line2 = "   Data "
+                    _Line = "   Data "
                     Dim value_flags As String
                     ' Values are normalised again at export, so a Data line never carries text the
                     ' chosen type cannot hold.
@@ -1703,71 +1703,71 @@ Public Class frmMain
                             ' For bits the step column reads True when editable and False when
                             ' read only. The initial value is appended only when editable.
                             _Node.ValueStep = (Not (_Node.ReadOnlyValue)).ToString()
-                            _Line2 = _Line2 & "Menu_value_bit" & value_flags & ", " & _Node.ValueID & ", " & _Node.ValueStep
+                            _Line = _Line & "Menu_value_bit" & value_flags & ", " & _Node.ValueID & ", " & _Node.ValueStep
                             If Not (_Node.ValueStep = "False") Then
-                                _Line2 = _Line2 & ", " & _Node.ValueStart
+                                _Line = _Line & ", " & _Node.ValueStart
                             End If
                         Case ValueTypeEnum.ValueByte
-                            _Line2 = _Line2 & "Menu_value_byte" & value_flags & ", " & _Node.ValueID & ", " & _Node.ValueStep & ", " & _Node.ValueMin & ", " & _Node.ValueMax
+                            _Line = _Line & "Menu_value_byte" & value_flags & ", " & _Node.ValueID & ", " & _Node.ValueStep & ", " & _Node.ValueMin & ", " & _Node.ValueMax
                             ' The initial value column is written only for editable values;
                             ' read-only ones carry step 0 from SaveNodesFileFormat_1_0.
                             If Not (_Node.ValueStep = "0") Then
-                                _Line2 = _Line2 & ", " & _Node.ValueStart
+                                _Line = _Line & ", " & _Node.ValueStart
                             End If
                         Case ValueTypeEnum.ValueWord
                             ' Word, integer, long, single and double literals carry the BASIC type
                             ' suffix after each number.
-                            _Line2 = _Line2 & "Menu_value_word" & value_flags & ", " & _Node.ValueID & ", " & _Node.ValueStep & "%, " & _Node.ValueMin & "%, " & _Node.ValueMax & "%"
+                            _Line = _Line & "Menu_value_word" & value_flags & ", " & _Node.ValueID & ", " & _Node.ValueStep & "%, " & _Node.ValueMin & "%, " & _Node.ValueMax & "%"
                             If Not (_Node.ValueStep = "0") Then
-                                _Line2 = _Line2 & ", " & _Node.ValueStart & "%"
+                                _Line = _Line & ", " & _Node.ValueStart & "%"
                             End If
                         Case ValueTypeEnum.ValueInteger
-                            _Line2 = _Line2 & "Menu_value_integer" & value_flags & ", " & _Node.ValueID & ", " & _Node.ValueStep & "%, " & _Node.ValueMin & "%, " & _Node.ValueMax & "%"
+                            _Line = _Line & "Menu_value_integer" & value_flags & ", " & _Node.ValueID & ", " & _Node.ValueStep & "%, " & _Node.ValueMin & "%, " & _Node.ValueMax & "%"
                             If Not (_Node.ValueStep = "0") Then
-                                _Line2 = _Line2 & ", " & _Node.ValueStart & "%"
+                                _Line = _Line & ", " & _Node.ValueStart & "%"
                             End If
                         Case ValueTypeEnum.ValueDWord
                             ' DWord values are emitted as four separate bytes in BitConverter
                             ' order, not as one literal.
-                            _Line2 = _Line2 & "Menu_value_dword" & value_flags & ", " & _Node.ValueID & ", " & DWordToDataString(_Node.ValueStep) & ", " & DWordToDataString(_Node.ValueMin) & ", " & DWordToDataString(_Node.ValueMax)
+                            _Line = _Line & "Menu_value_dword" & value_flags & ", " & _Node.ValueID & ", " & DWordToDataString(_Node.ValueStep) & ", " & DWordToDataString(_Node.ValueMin) & ", " & DWordToDataString(_Node.ValueMax)
                             If Not (_Node.ValueStep = "0") Then
-                                _Line2 = _Line2 & ", " & DWordToDataString(_Node.ValueStart)
+                                _Line = _Line & ", " & DWordToDataString(_Node.ValueStart)
                             End If
                         Case ValueTypeEnum.ValueLong
-                            _Line2 = _Line2 & "Menu_value_long" & value_flags & ", " & _Node.ValueID & ", " & _Node.ValueStep & "&, " & _Node.ValueMin & "&, " & _Node.ValueMax & "&"
+                            _Line = _Line & "Menu_value_long" & value_flags & ", " & _Node.ValueID & ", " & _Node.ValueStep & "&, " & _Node.ValueMin & "&, " & _Node.ValueMax & "&"
                             If Not (_Node.ValueStep = "0") Then
-                                _Line2 = _Line2 & ", " & _Node.ValueStart & "&"
+                                _Line = _Line & ", " & _Node.ValueStart & "&"
                             End If
                         Case ValueTypeEnum.ValueSingle
-                            _Line2 = _Line2 & "Menu_value_single" & value_flags & ", " & _Node.ValueID & ", " & _Node.ValueStep & "!, " & _Node.ValueMin & "!, " & _Node.ValueMax & "!"
+                            _Line = _Line & "Menu_value_single" & value_flags & ", " & _Node.ValueID & ", " & _Node.ValueStep & "!, " & _Node.ValueMin & "!, " & _Node.ValueMax & "!"
                             If Not (_Node.ValueStep = "0") Then
-                                _Line2 = _Line2 & ", " & _Node.ValueStart & "!"
+                                _Line = _Line & ", " & _Node.ValueStart & "!"
                             End If
                         Case ValueTypeEnum.ValueDouble
-                            _Line2 = _Line2 & "Menu_value_double" & value_flags & ", " & _Node.ValueID & ", " & _Node.ValueStep & "#, " & _Node.ValueMin & "#, " & _Node.ValueMax & "#"
+                            _Line = _Line & "Menu_value_double" & value_flags & ", " & _Node.ValueID & ", " & _Node.ValueStep & "#, " & _Node.ValueMin & "#, " & _Node.ValueMax & "#"
                             If Not (_Node.ValueStep = "0") Then
-                                _Line2 = _Line2 & ", " & _Node.ValueStart & "#"
+                                _Line = _Line & ", " & _Node.ValueStart & "#"
                             End If
                         Case ValueTypeEnum.ValueString
-                            _Line2 = _Line2 & "Menu_value_string" & value_flags & ", " & _Node.ValueID & ", " & _Node.ValueStep
+                            _Line = _Line & "Menu_value_string" & value_flags & ", " & _Node.ValueID & ", " & _Node.ValueStep
                             If Not (_Node.ValueStep = "0") Then
-                                _Line2 = _Line2 & ", """ & _Node.ValueStart & """"
+                                _Line = _Line & ", """ & _Node.ValueStart & """"
                             End If
                     End Select
 
                     ' pad line for comments
-                    _Line2 = _Line2 & RepeatString(" ", 60 - (Len(_Line2))) & "' " & _StringCount & ", " & _Node.Text
+                    _Line = _Line & RepeatString(" ", 60 - (Len(_Line))) & "' " & _StringCount & ", " & _Node.Text
 
                     If _Node.ReadOnlyValue Then
-                        _Line2 = _Line2 & ", read only"
+                        _Line = _Line & ", read only"
                     End If
 
-                    _Writer2.WriteLine(_Line2)
+                    _FileWriter.WriteLine(_Line)
 
                 End If
             Next
 
-            _Writer2.WriteLine(vbNewLine & "Macro Menu_varpointers")
+            _FileWriter.WriteLine(vbNewLine & "Macro Menu_varpointers")
 
             For _Index = 1 To MenuNode.EntryCount
                 _Node = DirectCast(MenuTree.Nodes(0).Nodes(0), MenuNode).GetNodeByIndex(_Index)
@@ -1776,61 +1776,61 @@ Public Class frmMain
                     ' The index is the value's ChildID, the running count of value entries set
                     ' during SaveNodesFileFormat_1_0. It matches the Child column of the value's
                     ' entry row.
-                    _Line2 = "   Menu_value_varpointer(" & _Node.ChildID & ") = Varptr(" & _Node.ValueVariable & ")"
+                    _Line = "   Menu_value_varpointer(" & _Node.ChildID & ") = Varptr(" & _Node.ValueVariable & ")"
                     ' pad line for comments
-                    _Line2 = _Line2 & RepeatString(" ", 60 - (Len(_Line2))) & "' " & _Node.Text & ", entry: " & _Node.EntryID & ", value: " & _Node.ValueID
-                    _Writer2.WriteLine(_Line2)
+                    _Line = _Line & RepeatString(" ", 60 - (Len(_Line))) & "' " & _Node.Text & ", entry: " & _Node.EntryID & ", value: " & _Node.ValueID
+                    _FileWriter.WriteLine(_Line)
                 End If
             Next
 
-            _Writer2.WriteLine("End Macro" & vbNewLine)
+            _FileWriter.WriteLine("End Macro" & vbNewLine)
 
             ' The string-edit character table is written only when string values exist. The two
             ' 254 rows delimit it.
             If (MenuNode.ValueStringCount > 0) Then
                 'write character table for value string editing
-                _Writer2.WriteLine("Menu_string_characters:")
-                _Writer2.WriteLine("   ' Table of characters used in string editing")
-                _Writer2.WriteLine("   Data 254                                              ' start of table, needed" & vbNewLine)
+                _FileWriter.WriteLine("Menu_string_characters:")
+                _FileWriter.WriteLine("   ' Table of characters used in string editing")
+                _FileWriter.WriteLine("   Data 254                                              ' start of table, needed" & vbNewLine)
 
-                _Writer2.WriteLine("   Data """ & DirectCast(MenuTree.Nodes(0), MenuRootNode).StringEditCharacters & """" & vbNewLine)
+                _FileWriter.WriteLine("   Data """ & DirectCast(MenuTree.Nodes(0), MenuRootNode).StringEditCharacters & """" & vbNewLine)
 
-                _Writer2.WriteLine("   ' special characters with function, these are needed")
-                _Writer2.WriteLine("   Data Menu_character_backspace                         ' backspace")
-                _Writer2.WriteLine("   Data Menu_character_finish                            ' finish string editing")
-                _Writer2.WriteLine("   Data 254                                              ' end of table" & vbNewLine)
+                _FileWriter.WriteLine("   ' special characters with function, these are needed")
+                _FileWriter.WriteLine("   Data Menu_character_backspace                         ' backspace")
+                _FileWriter.WriteLine("   Data Menu_character_finish                            ' finish string editing")
+                _FileWriter.WriteLine("   Data 254                                              ' end of table" & vbNewLine)
             End If
 
         End If
 
-        _Writer2.WriteLine("Menu_data_jumpover:" & vbNewLine)
+        _FileWriter.WriteLine("Menu_data_jumpover:" & vbNewLine)
 
         ' save designer version
-        _Writer2.WriteLine("'(")
+        _FileWriter.WriteLine("'(")
         ' Open searches for this marker. The blob sits inside the '( ... ') block comment, so the
         ' compiler skips it.
-        _Writer2.WriteLine("###DESIGNER###")
-        Dim _Bin As Byte = 0
+        _FileWriter.WriteLine("###DESIGNER###")
+        Dim _LineLength As Byte = 0
         Dim _Byte As Integer
         ' Each byte becomes two hex characters, and a line break follows every 80 characters.
         ' Example: 100 compressed bytes give lines of 80, 80 and 40 characters.
         Do While True
-            If _Bin < 80 Then
+            If _LineLength < 80 Then
                 _Byte = _CompressedStream.ReadByte()
                 If _Byte = -1 Then
                     Exit Do
                 End If
-                _Writer2.Write(ByteToHex(Convert.ToByte(_Byte)))
-                _Bin = _Bin + 2
+                _FileWriter.Write(ByteToHex(Convert.ToByte(_Byte)))
+                _LineLength = _LineLength + 2
             Else
-                _Writer2.WriteLine("")
-                _Bin = 0
+                _FileWriter.WriteLine("")
+                _LineLength = 0
             End If
 
         Loop
-        _Writer2.WriteLine(vbNewLine & "###DESIGNER_END###")
-        _Writer2.WriteLine("')")
-        _Writer2.Close()
+        _FileWriter.WriteLine(vbNewLine & "###DESIGNER_END###")
+        _FileWriter.WriteLine("')")
+        _FileWriter.Close()
         _WriteStream.Close()
     End Sub
 
@@ -2126,10 +2126,10 @@ Public Class frmMain
         ' side must be mirrored here.
         Dim _GZipper As GZipStream
         Dim _CompressedReader As StreamReader
-        Dim _line2 As String
+        Dim _HexPair As String
 
         ' read compressed blocks from file and convert to uncompressed format
-        _line2 = ""
+        _HexPair = ""
         Do
             Dim _line As String = RemoveWhitespace(ReadStream.ReadLine)
 
@@ -2138,13 +2138,13 @@ Public Class frmMain
             ' go though all chars in line
             For Each c As Char In _line
 
-                _line2 = _line2 & c
-                If Len(_line2) = 2 Then
+                _HexPair = _HexPair & c
+                If Len(_HexPair) = 2 Then
                     ' Pairs are taken across line ends, since RemoveWhitespace dropped the breaks.
                     ' "&H" & "1f" converts to 31 and is stored as one byte, the reverse of
                     ' ByteToHex.
-                    _CompressedStream.WriteByte(CByte(AscW(Convert.ToChar(CInt("&H" & _line2)))))
-                    _line2 = ""
+                    _CompressedStream.WriteByte(CByte(CInt("&H" & _HexPair)))
+                    _HexPair = ""
                 End If
 
             Next
