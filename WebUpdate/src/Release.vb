@@ -1,5 +1,4 @@
 Imports System.Xml
-Imports System.Xml.Serialization
 Imports System.Net
 Imports System.IO
 Imports System.ComponentModel
@@ -252,7 +251,6 @@ Public Class Release
     ''' caller.
     ''' </summary>
     Public Shared Shadows Function FromURL(ByVal url As String) As Release
-        Dim xs As New XmlSerializer(GetType(Release))
         Dim request As WebRequest
         Dim response As WebResponse
         Dim reader As StreamReader

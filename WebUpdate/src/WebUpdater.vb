@@ -775,8 +775,7 @@ Public Class WebUpdater
     ''' <returns>Im Erfolgsfall die neuste Version</returns>
     ''' <remarks></remarks>
     Public Function CheckOnUpdate(delay As Int32) As UpdateSearchResult
-        Dim result As UpdateSearchResult = Me.CheckOnUpdate(Me._SearchMethod, delay, Me._UpdateURL)
-        Return result
+        Return Me.CheckOnUpdate(Me._SearchMethod, delay, Me._UpdateURL)
     End Function
 
     ''' <summary>
@@ -786,8 +785,7 @@ Public Class WebUpdater
     ''' <returns>Im Erfolgsfall die neuste Version</returns>
     ''' <remarks></remarks>
     Public Function CheckOnUpdate(url As String) As UpdateSearchResult
-        Dim result As UpdateSearchResult = Me.CheckOnUpdate(Me._SearchMethod, 0, url)
-        Return result
+        Return Me.CheckOnUpdate(Me._SearchMethod, 0, url)
     End Function
 
     ''' <summary>
@@ -796,8 +794,7 @@ Public Class WebUpdater
     ''' <returns>Im Erfolgsfall die neuste Version</returns>
     ''' <remarks></remarks>
     Public Function CheckOnUpdate() As UpdateSearchResult
-        Dim result As UpdateSearchResult = Me.CheckOnUpdate(Me._SearchMethod, Me._Delay, Me._UpdateURL)
-        Return result
+        Return Me.CheckOnUpdate(Me._SearchMethod, Me._Delay, Me._UpdateURL)
     End Function
     ''' <summary>
     ''' Zeigt den UpdateDialog und ermöglicht dem Benutzer ein Update zu starten
@@ -1070,9 +1067,7 @@ Public Class WebUpdater
     ''' <returns>Gibt als Zeitspanne die differenz zwischen der heutigen und letzten Updatesuchzeit zurück</returns>
     ''' <remarks></remarks>
     Public Function GetTimeSpan() As TimeSpan
-        Dim span As TimeSpan
-        span = Now.Subtract(Me._LastUpdate)
-        Return span
+        Return Now.Subtract(Me._LastUpdate)
     End Function
 
     ''' <summary>
