@@ -14,10 +14,8 @@ Module ModulePlainCompressedStream
   Public Property DestinationStream As System.IO.Stream
   Private _BufferStream As IO.MemoryStream
   Private _GZIPStream As IO.Compression.GZipStream
-  '2. Constructor
   Public Sub New()
   End Sub
-  '2. Constructor:GZIP
   Public Sub New(ByVal Source As IO.Stream, ByVal Destination As IO.Stream)
 
    Me.New()
@@ -25,7 +23,6 @@ Module ModulePlainCompressedStream
    Me.DestinationStream = Destination
 
   End Sub
-  '3. Compress
 
 
   Public Sub Encode(Optional ByVal LineWidth As Byte = 80)
@@ -35,7 +32,6 @@ Module ModulePlainCompressedStream
    Dim DBT() As Byte 'DeByteTemp
    Dim DB As Byte = 0 'ByteTemp
    DBT = {0, 0, 0}
-   Dim DBTC As Byte = 0 'DeByteTempCounter
    Dim IntTemp As Integer = 0
    Dim Base64Temp As String = ""
    Dim LineTemp As String = ""
@@ -52,7 +48,6 @@ Module ModulePlainCompressedStream
    ' Closing writes the last compressed block; the buffer stays open (leaveOpen) to be read below.
    Me._GZIPStream.Close()
    DB = 0
-   Dim counter As Byte = 0
 
    Dim DBCounter As Byte = 0
    Dim k As Byte
@@ -114,11 +109,11 @@ Module ModulePlainCompressedStream
    Me._BufferStream = New System.IO.MemoryStream
 
 
-   Dim T3 As Byte() 'T3 is used to convert base64 strings back to bytes
+   Dim DecodedBytes As Byte() 'the bytes of one Base64 group
    Dim IntTemp As Integer ' For counting
-   Dim ZTemp As String
+   Dim Base64Group As String
    Dim lineOfText As String = ""
-   ZTemp = ""
+   Base64Group = ""
    Me.SourceStream.Position = 0
 
 
@@ -127,11 +122,11 @@ Module ModulePlainCompressedStream
     ' Line breaks are ignored and characters are regrouped by fours, because Encode can split a
     ' group across two lines.
     For i As Integer = 0 To lineOfText.Length - 1
-     ZTemp &= lineOfText.Substring(i, 1)
-     If ZTemp.Length = 4 Then
-      T3 = Convert.FromBase64String(ZTemp)
-      _BufferStream.Write(T3, 0, T3.Count) 'Write bytes to buffer stream
-      ZTemp = "" 'Reset holding string to zero
+     Base64Group &= lineOfText.Substring(i, 1)
+     If Base64Group.Length = 4 Then
+      DecodedBytes = Convert.FromBase64String(Base64Group)
+      _BufferStream.Write(DecodedBytes, 0, DecodedBytes.Count) 'Write bytes to buffer stream
+      Base64Group = "" 'Reset holding string to zero
      End If
     Next
 
@@ -139,9 +134,9 @@ Module ModulePlainCompressedStream
 
    ' A remainder only exists if the total character count is not a multiple of 4. FromBase64String
    ' then throws a FormatException.
-   If Not ZTemp = System.String.Empty Then
-    T3 = Convert.FromBase64String(ZTemp)
-    _BufferStream.Write(T3, 0, T3.Count) 'Write bytes to buffer stream
+   If Not Base64Group = System.String.Empty Then
+    DecodedBytes = Convert.FromBase64String(Base64Group)
+    _BufferStream.Write(DecodedBytes, 0, DecodedBytes.Count) 'Write bytes to buffer stream
    End If
 
    Me._BufferStream.Position = 0
