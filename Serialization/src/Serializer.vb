@@ -207,7 +207,7 @@ Public Class Serializer
             Public Shared Function NodeToFont(ByVal node As XmlNode) As Font
                 Dim fontname As String = GetAttribute(node, "Name").Value
                 Dim fontsize As Single = CSng(GetAttribute(node, "Size").Value)
-                Dim style As FontStyle = CType(CInt(System.Enum.Parse(GetType(FontStyle), GetAttribute(node, "Style").Value)), FontStyle)
+                Dim style As FontStyle = DirectCast(System.Enum.Parse(GetType(FontStyle), GetAttribute(node, "Style").Value), FontStyle)
                 NodeToFont = New Font(fontname, fontsize, style)
             End Function
 
