@@ -1891,7 +1891,7 @@ Public Class frmMain
     ' save node recursively
     Public Sub SaveNodesFileFormat_1_0(ByVal Writestream As StreamWriter, ByVal Tree As TreeNodeCollection, ByRef StringData As String(), ByRef StringIndex As Byte)
         ' Writes every node of one sibling level before descending, so a parent's record always
-        ' comes before its children's. OpenFileDialog loading relies on this to find parents.
+        ' comes before its children's. OpenFileFormat_1_0 relies on this to find parents.
         ' Record per node: parent ID, EntryID, type name, caption, value fields for value entries,
         ' then ChildID.
         Dim FirstEntry As MenuNode = Nothing
